@@ -102,6 +102,13 @@ Friend Module AppCommon
     Friend Const FastOFID As Integer = 4
     Friend Const FastSimOFID As Integer = 5
     Friend Const PositionsOFID As Integer = 6
+    Friend Enum APIDataType
+        [Option] = HawkOFID
+    End Enum
+    Friend Enum OptionSourceFlags
+        FromFastSimTrade = FastSimOFID
+    End Enum
+    Friend Const vbEsc As Char = ChrW(27)
 #Region "Option Contract Requests"
     Friend QuadHasContracts As Boolean
     Friend QuadContractCount As Integer
@@ -198,6 +205,7 @@ Friend Module AppCommon
         IBWrongVersion = 1
         IBConnected = 2
         IBActive = 3
+        Starting = 4
     End Enum
     Friend PositionsNeedUpdate As Boolean
     Friend PositionsNeedMoreUpdate As Boolean
@@ -2141,6 +2149,10 @@ Friend Module AppCommon
         DoubleRuby
         Emerald
         DoubleEmerald
+        GBuy
+        GSell
+        GCover
+        GRShort
     End Enum
 End Module
 End Namespace

@@ -114,4 +114,20 @@ Friend Class HeadTimestampEventArgs
     Public Property requestId As Integer
     Public Property timeStamp As String
 End Class
+Friend Class PositionEventArgs
+    Public Property account As String
+    Public Property contract As Contract
+    Public Property pos As Decimal
+    Public Property avgCost As Double
+End Class
+
+Friend Class SecurityDefinitionOptionParameterEventArgs
+    Public Property reqId As Integer
+    Public Property exchange As String
+    Public Property underlyingConId As Integer
+    Public Property tradingClass As String
+    Public Property multiplier As String
+    Public Property expirations As HashSet(Of String)
+    Public Property strikes As HashSet(Of Double)
+End Class
 End Namespace

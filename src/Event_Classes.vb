@@ -116,4 +116,26 @@ Friend Class UserInfoEventArgs
     Public Property reqId As Integer
     Public Property whiteBrandingId As String
 End Class
+Namespace Utils
+    ''' <summary>
+    ''' The IB tick ids the receivers use.
+    ''' </summary>
+    Friend Enum TickType
+        BidSize = 0
+        Bid = 1
+        Ask = 2
+        AskSize = 3
+        Last = 4
+        LastSize = 5
+        High = 6
+        Low = 7
+        Volume = 8
+        Close = 9
+        OptionImpliedVol = 24
+        OptionCallOpenInterest = 27
+        OptionPutOpenInterest = 28
+        RtVolume = 48
+        Halted = 49
+    End Enum
+End Namespace
 End Namespace

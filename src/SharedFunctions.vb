@@ -8,9 +8,9 @@ Module SharedFunctions
     ''' <summary>
     ''' Clearing the sign bit keeps the value non-negative after TickCount wraps.
     ''' </summary>
-    Private Function GetTick() As Integer
+    Friend Function TickNow() As Integer
         On Error Resume Next
-        GetTick = Environment.TickCount And &H7FFFFFFF
+        TickNow = Environment.TickCount And &H7FFFFFFF
     End Function
     ''' <summary>
     ''' The fast and auto-trade timers get their intervals here but run only after their Start

@@ -593,7 +593,7 @@ Friend Class frmOptionList
     End Sub
 
     Public Sub AppFormEvent(eType As FormEventTypes) Implements IAppEventsInterface.AppFormEvent
-        If eType = FormEventTypes.ThemeChanged Then
+        If eType = FormEventTypes.feDarkMode Then
             FixDarkMode()
         End If
     End Sub

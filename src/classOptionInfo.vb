@@ -59,6 +59,9 @@ End Class
 
 
 Public Class OptionPrice
+    Friend Enum enXType
+        OptionTabs = TabsOFID
+    End Enum
     Friend OptCode, StockCode As String
     Friend ConID, LastDataTick, LastGeneralData, LastGreekData, LastPainted, Seconds As Integer
     Friend LastTradeTime As Date

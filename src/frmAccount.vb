@@ -142,7 +142,7 @@ Friend Class frmAccount : Implements IAppEventsInterface
     End Sub
     Public Sub AppFormEvent(eType As FormEventTypes) Implements IAppEventsInterface.AppFormEvent
         Select Case eType
-            Case FormEventTypes.DarkModeChanged
+            Case FormEventTypes.feDarkMode
                 FixDarkMode()
         End Select
     End Sub

@@ -452,7 +452,7 @@ Partial Friend Class frmAsk
     Public Sub AppFormEvent(eType As FormEventTypes) Implements IAppEventsInterface.AppFormEvent
 
         Select Case eType
-            Case FormEventTypes.appDarkMode
+            Case FormEventTypes.feDarkMode
                 FixDarkMode()
 
         End Select

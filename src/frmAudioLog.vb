@@ -185,7 +185,7 @@ Friend Class frmAudioLog
     End Sub
 
     Public Sub AppFormEvent(eType As FormEventTypes) Implements IAppEventsInterface.AppFormEvent
-        If eType = FormEventTypes.refresh_colors Then FixDarkMode()
+        If eType = FormEventTypes.feDarkMode Then FixDarkMode()
     End Sub
 End Class
 End Namespace

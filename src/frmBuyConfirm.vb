@@ -885,7 +885,7 @@ Friend Class frmBuyConfirm
 
     Public Sub AppFormEvent(eType As FormEventTypes) Implements IAppEventsInterface.AppFormEvent
         Select Case eType
-            Case FormEventTypes.DarkModeChanged
+            Case FormEventTypes.feDarkMode
                 FixDarkMode()
         End Select
     End Sub

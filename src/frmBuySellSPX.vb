@@ -335,7 +335,7 @@ Friend Class frmBuySellSPX
     Public Sub AppFormEvent(ByVal eType As FormEventTypes) Implements IAppEventsInterface.AppFormEvent
         On Error Resume Next
         Select Case eType
-            Case FormEventTypes.DarkModeChanged
+            Case FormEventTypes.feDarkMode
                 FixDarkMode()
         End Select
     End Sub

@@ -1360,7 +1360,7 @@ Friend Class frmCloseConfirm
 #Region "Look & Feel"
     Public Sub AppFormEvent(eType As FormEventTypes) Implements IAppEventsInterface.AppFormEvent
         Select Case eType
-            Case FormEventTypes.DarkMode
+            Case FormEventTypes.feDarkMode
                 FixDarkMode()
         End Select
     End Sub

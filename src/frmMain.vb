@@ -132,6 +132,7 @@ Public Class frmMain
 
         ' Runs before the form is first shown.
         ServerStart()
+        cmdStart.Visible = TestAvailable
 
         Me.Left = 0
         Me.Top = 0

@@ -682,7 +682,7 @@ Public Class frmOpenOrders
 
     Public Sub AppFormEvent(eType As FormEventTypes) Implements IAppEventsInterface.AppFormEvent
         Select Case eType
-            Case FormEventTypes.DarkModeSet
+            Case FormEventTypes.feDarkMode
                 FixDarkMode()
         End Select
     End Sub

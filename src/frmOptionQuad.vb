@@ -1632,7 +1632,7 @@ Friend Class frmOptionQuad
     End Sub
     Public Sub AppFormEvent(eType As FormEventTypes) Implements IAppEventsInterface.AppFormEvent
         Select Case eType
-            Case FormEventTypes.AppColorChanged
+            Case FormEventTypes.feDarkMode
                 FixDarkMode()
         End Select
 

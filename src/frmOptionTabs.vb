@@ -964,7 +964,7 @@ Public Class frmOptionTabs
     Public Sub AppFormEvent(ByVal eType As FormEventTypes) Implements IAppEventsInterface.AppFormEvent
         On Error Resume Next
         Select Case eType
-            Case FormEventTypes.ColorsChanged
+            Case FormEventTypes.feDarkMode
                 PaintControls()
         End Select
     End Sub

@@ -755,7 +755,7 @@ Partial Friend Class frmOptionX
     'events
     Sub AppFormEvent(ByVal eType As FormEventTypes) Implements IAppEventsInterface.AppFormEvent
         ' Only the DarkMode event is handled; all other event types are ignored.
-        If eType = FormEventTypes.DarkMode Then FixDarkMode()
+        If eType = FormEventTypes.feDarkMode Then FixDarkMode()
     End Sub
 
     Private Sub opt_ClickedShiftCode(OptCode As String) Handles OptControl.ClickCodeShift

@@ -731,7 +731,7 @@ Friend Class frmPositions
     Public Sub AppFormEvent(ByVal eType As FormEventTypes) _
         Implements IAppEventsInterface.AppFormEvent
         Select Case eType
-            Case FormEventTypes.AppColorsChanged
+            Case FormEventTypes.feDarkMode
                 FixDarkMode()
             Case Else
                 ' -- do nothing for now
