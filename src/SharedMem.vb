@@ -51,6 +51,15 @@ Public Class SharedMem
         Return True
     End Function
 
+    Friend Sub CloseMap()
+        On Error Resume Next
+        ' The view is unmapped before the handle closes; later reads or writes fail instead of
+        ' touching freed memory.
+        AppSharedMemory.NativeMethod.UnmapViewOfFile(mpView)
+        mpView = IntPtr.Zero
+        mhMapFile.Close()
+    End Sub
+
     Friend Function GetByte(ByVal vintOffset As Integer) As Byte
         Return Marshal.ReadByte(mpView, vintOffset)
     End Function
