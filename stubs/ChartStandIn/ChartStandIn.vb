@@ -1,8 +1,9 @@
 ' Stands in for the charting program that drives the IB Data Feed through named shared memory.
 ' It maps the feed's maps by name (through the kernel32 stand-in under Mono), writes the request
 ' block of SMIBI, changes the alive byte (SMIBI 1) every second, takes typed commands on stdin (a
-' pipe works too) and prints what the feed wrote. Usage: ChartStandIn.exe [modeflags] [memberlevel]
-' (mode flags 1 SPXMode, 2 RendaNia, 4 LuxuryEdition; default 0 1). Type "help" for the commands.
+' pipe works too) and prints what the feed wrote. Usage: ChartStandIn.exe [spx] (the argument spx
+' sets SPXMode). It writes no edition flags and member level 0: membership and editions are the
+' real charting program's to give. Type "help" for the commands.
 Imports System.Runtime.InteropServices
 Imports System.Text
 Imports System.Linq
@@ -209,10 +210,10 @@ Module ChartStandIn
 
         ' The code size goes last: the feed takes the block once it is nonzero.
         Marshal.WriteByte(IBI, 2, MaxStocks)
-        Marshal.WriteByte(IBI, 4, CByte(If(Args.Length > 0, Val(Args(0)), 0)))
+        Marshal.WriteByte(IBI, 4, CByte(If(Args.Length > 0 AndAlso LCase(Args(0)) = "spx", 1, 0)))
         Marshal.WriteInt32(IBI, 17, BarArea)
         Marshal.WriteInt32(IBI, 21, HawkArea)
-        Marshal.WriteByte(IBI, 16, CByte(If(Args.Length > 1, Val(Args(1)), 1)))
+        Marshal.WriteByte(IBI, 16, 0)
         Marshal.WriteByte(IBI, 3, CodeSize)
 
         Dim Alive As New Threading.Timer(Sub() Marshal.WriteByte(IBI, 1, CByte((Marshal.ReadByte(IBI, 1) + 1) Mod 256)), Nothing, 0, 1000)
