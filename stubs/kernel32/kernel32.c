@@ -40,14 +40,20 @@ static void *fail(int code)
     return NULL;
 }
 
-/* Name "X" becomes "/X"; '/' is not allowed inside a POSIX name, so it becomes '_'. */
+/* Name "X" becomes "/X"; '/' is not allowed inside a POSIX name, so it becomes '_'. Windows keeps
+   names per logon session; KERNEL32_SESSION, when set, stands for that session and prefixes them. */
 static void shm_name(const char *name, char *out, size_t len)
 {
-    size_t i;
+    size_t i, j = 1;
+    const char *session = getenv("KERNEL32_SESSION");
     out[0] = '/';
-    for (i = 0; name[i] && i + 2 < len; i++)
-        out[i + 1] = name[i] == '/' ? '_' : name[i];
-    out[i + 1] = 0;
+    for (i = 0; session && session[i] && j + 2 < len; i++)
+        out[j++] = session[i] == '/' ? '_' : session[i];
+    if (session && *session && j + 2 < len)
+        out[j++] = '_';
+    for (i = 0; name[i] && j + 1 < len; i++)
+        out[j++] = name[i] == '/' ? '_' : name[i];
+    out[j] = 0;
 }
 
 /* Mono looks up CreateFileMapping, then CreateFileMappingA for CharSet.Auto/Ansi on Linux, and
