@@ -2046,6 +2046,8 @@ Friend Module AppCommon
         Dim zoneID As String
         epoch = New DateTime(1970, 1, 1, 0, 0, 0, DateTimeKind.Utc)
         zoneID = "Eastern Standard Time"
+        ' Mono on Linux knows the zone only by its IANA name.
+        If Environment.OSVersion.Platform = PlatformID.Unix Then zoneID = "America/New_York"
         Try
             ' The offset is -4 while US Eastern time is on daylight saving and -5 otherwise. It is
             ' computed once at startup.
