@@ -168,3 +168,23 @@ Namespace IB_Data_Feed.Tests
         End Sub
     End Class
 End Namespace
+
+Namespace IB_Data_Feed.Tests
+    <Collection("2 Feed")>
+    Public Class MainWindowTests
+        Private ReadOnly F As Feed
+        Public Sub New(f As Feed)
+            Me.F = f
+        End Sub
+
+        ''' <summary>Job 6: the chart's ShowWindows brings back the hidden status window with its times, and the feed summary.</summary>
+        <Fact>
+        Public Sub ShowWindowsShowsTheStatusWindow()
+            F.Ui(Sub() F.Main.Hide())
+            F.Command(CommandCodes.ShowWindows)
+            Assert.True(F.WaitFor(Function() F.Main.Visible AndAlso ShowDataVisible, 10), "windows not shown")
+            Assert.StartsWith("Times ", F.Ui(Function() F.Main.lblTime.Text))
+            F.Ui(Sub() Application.OpenForms.OfType(Of frmShowData).Single.Close())
+        End Sub
+    End Class
+End Namespace
