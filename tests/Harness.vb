@@ -92,6 +92,7 @@ Namespace IB_Data_Feed.Tests
         Public Sub New()
             Port = FreePort()
             Tws = StartProgram("TwsStandIn.exe", Port.ToString & " market.txt", "")
+            Tws.BeginOutputReadLine()
             Thread.Sleep(1500)
             SetIBRegistry("Socket", Port.ToString)
             For Each w As String In {"OpenFastTrade", "OpenFastSimTrade", "OpenQuad", "OpenOList", "OpenOTabs", "OpenAccount", "OpenOrders", "OpenPositions", "OpenAudio", "OpenAsk"}
