@@ -68,6 +68,7 @@ Partial Class frmOpenOrders
         '
         'grd
         '
+        Me.grd.AllowUserToAddRows = False
         Me.grd.AllowUserToOrderColumns = True
         Me.grd.ColumnHeadersHeightSizeMode = System.Windows.Forms.DataGridViewColumnHeadersHeightSizeMode.AutoSize
         Me.grd.Columns.AddRange(New System.Windows.Forms.DataGridViewColumn() {Me.cAccount, Me.Base, Me.Strike, Me.Symbol, Me.cAction, Me.CallPut, Me.Status, Me.AvgCost, Me.Want, Me.Filled, Me.cTime, Me.Cancel, Me.OrderID})

@@ -131,6 +131,13 @@ Namespace IB_Data_Feed.Tests
         Friend Function Ui(Of T)(f As Func(Of T)) As T
             Return CType(Main.Invoke(f), T)
         End Function
+        ''' <summary>
+        ''' The program's default instance of a form (My.Forms), the one its own code names: call inside Ui.
+        ''' </summary>
+        Friend Shared Function Form(Of T As Form)() As T
+            Dim forms As Object = GetType(frmMain).Assembly.GetType("My.MyProject").GetProperty("Forms", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).GetValue(Nothing)
+            Return CType(forms.GetType.GetProperty(GetType(T).Name).GetValue(forms), T)
+        End Function
         Friend Function WaitFor(Condition As Func(Of Boolean), Seconds As Double) As Boolean
             Return WaitUntil(Function() Ui(Condition), Seconds)
         End Function
