@@ -81,10 +81,12 @@ Namespace IB_Data_Feed.Tests
                 Dim id As Integer = OrderOf(o, "BUY").OrderID
                 Assert.Equal(CStr(id), Registry.GetValue("HKEY_CURRENT_USER\Software\ZalroRa\IBBuySellStats", "LastOrderNumber", ""))
                 Assert.True(F.WaitFor(Function() Feed.Form(Of frmOpenOrders).grd.Rows.Cast(Of DataGridViewRow).Any(Function(r) CStr(r.Cells(12).Value) = FormatNumber(id, 0) AndAlso CStr(r.Cells(6).Value) = "Filled"), 20), "no filled row in Open Orders")
-                Assert.True(F.WaitFor(Function() IBPM.ContractsHeld(o.ConId, "") > 0, 30), "the bought option is not in the positions")
+                F.Ui(Sub() Feed.Form(Of frmPositions).Display())
+                Assert.True(F.WaitFor(Function() Feed.Form(Of frmPositions).grd.Rows.Cast(Of DataGridViewRow).Any(Function(r) CStr(r.Cells(3).Value) = o.OptCode), 30), "no row in Positions")
             Finally
                 Defaults()
                 F.Ui(Sub() Feed.Form(Of frmOpenOrders).Close())
+                F.Ui(Sub() Feed.Form(Of frmPositions).Close())
             End Try
         End Sub
 
