@@ -100,8 +100,7 @@ Namespace IB_Data_Feed.Tests
             Next
             Dim ready As New ManualResetEvent(False)
             UiThread = New Thread(Sub()
-                                      ' The program's default instance (My.Forms), which its own code names.
-                                      Main = GetType(frmMain).Assembly.GetType("My.MyProject").GetProperty("Forms", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).GetValue(Nothing).frmMain
+                                      Main = Form(Of frmMain)()
                                       Dim h As IntPtr = Main.Handle
                                       ready.Set()
                                       Application.Run(Main)
