@@ -220,9 +220,9 @@ Public Class frmShowData
 
         CurrentBackColor = Color.FromArgb(ColorIndex, ColorIndex, ColorIndex)
 
-        ' MarketSeconds is read as a packed 32-bit ARGB value, so its top byte sets the alpha of
-        ' the text colour.
-        CurrentForeColor = Color.FromArgb(MarketSeconds)
+        ' MarketSeconds is read as a packed 32-bit ARGB value; its alpha byte (0) is made opaque,
+        ' as Windows' grid text ignores it while Mono would draw nothing.
+        CurrentForeColor = Color.FromArgb(255, Color.FromArgb(MarketSeconds))
 
     End Sub
 End Class
