@@ -1470,7 +1470,7 @@ Public Class FastSimTrade
 
     Private Sub frm_KeyUp(sender As Object, e As KeyEventArgs) Handles MyBase.KeyUp
         On Error Resume Next
-        e.Handled = AppCommon.ProcessKeystroke(e.KeyValue, e.Shift, e.Control, e.Alt, Me)
+        e.Handled = AppCommon.ProcessKeystroke(e.KeyCode, e.Shift, e.Control, e.Alt, Me)
         If Not e.Handled Then
             If AppCommon.LastKeyALTZ Then
                 ResetFormPosition()

@@ -1885,7 +1885,7 @@ GetSubscriptions_exit:
     Private Sub frm_KeyUp(sender As Object, e As KeyEventArgs) Handles Me.KeyUp
         On Error Resume Next
 
-        e.Handled = ProcessKeystroke(CShort(e.KeyValue), e.Shift, e.Control, e.Alt, Me)
+        e.Handled = ProcessKeystroke(CShort(e.KeyCode), e.Shift, e.Control, e.Alt, Me)
         If Not e.Handled Then
             If LastKeyALTZ Then
                 ResetFormPosition()

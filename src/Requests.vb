@@ -464,7 +464,7 @@ Public Class StockBarManager
         If Len(Code) > 0 Then
             On Error Resume Next
             ' A missing code raises an error that is skipped, so the result is 0.
-            SlotForCode = Items.Item(Code).Slot
+            SlotForCode = CType(Items.Item(Code), RTB).Slot
         Else
             Return (0)
         End If

@@ -483,7 +483,7 @@ Friend Class frmOptionList
     End Sub
 
     Private Sub frm_KeyUp(sender As Object, e As KeyEventArgs) Handles Me.KeyUp
-        e.Handled = AppCommon.ProcessKeystroke(e.KeyValue, e.Shift, e.Control, e.Alt, Me)
+        e.Handled = AppCommon.ProcessKeystroke(e.KeyCode, e.Shift, e.Control, e.Alt, Me)
         ' Alt+Z, when not taken by the shared key handler, puts the window back at its default
         ' place and size.
         If e.Handled = False AndAlso AppCommon.LastKeyALTZ Then

@@ -341,7 +341,7 @@ Public Class frmATStatus
     Private Sub frm_KeyUp(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyUp
         On Error Resume Next
 
-        e.Handled = AppCommon.ProcessKeystroke(e.KeyValue, e.Shift, e.Control, e.Alt, Me)
+        e.Handled = AppCommon.ProcessKeystroke(e.KeyCode, e.Shift, e.Control, e.Alt, Me)
         ' Alt-Z resets the position only when ProcessKeystroke did not already handle the key.
         If Not e.Handled Then
             ' Alt-z - reset location

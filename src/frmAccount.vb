@@ -125,7 +125,7 @@ Friend Class frmAccount : Implements IAppEventsInterface
     End Sub
     Private Sub frm_KeyUp(Sender As Object, e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyUp
         On Error Resume Next
-        e.Handled = AppCommon.ProcessKeystroke(e.KeyValue, e.Shift, e.Control, e.Alt, Me)
+        e.Handled = AppCommon.ProcessKeystroke(e.KeyCode, e.Shift, e.Control, e.Alt, Me)
         If e.Handled = False Then
             ' Alt+Z moves the window to 0,0 only when the shared handler left the key unhandled.
             If AppCommon.LastKeyALTZ Then

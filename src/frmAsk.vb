@@ -420,7 +420,7 @@ Partial Friend Class frmAsk
     Private Sub frm_KeyUp(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyUp
         On Error Resume Next
 
-        e.Handled = ProcessKeystroke(e.KeyValue, e.Shift, e.Control, e.Alt, Me)
+        e.Handled = ProcessKeystroke(e.KeyCode, e.Shift, e.Control, e.Alt, Me)
 
         If e.Handled = False Then
             ' Alt+Z, when ProcessKeystroke leaves it unhandled, moves the window back to the

@@ -168,7 +168,7 @@ Friend Class frmAudioLog
         Next
     End Sub
     Private Sub frm_KeyUp(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyUp
-        e.Handled = ProcessKeystroke(e.KeyValue, e.Shift, e.Control, e.Alt, Me)
+        e.Handled = ProcessKeystroke(e.KeyCode, e.Shift, e.Control, e.Alt, Me)
         ' ALT+Z resets the window only when the shared key handler did not handle the key.
         If e.Handled = False AndAlso LastKeyALTZ Then ResetFormPosition()
     End Sub

@@ -706,7 +706,7 @@ Friend Class frmBuyConfirm
 
     Private Sub frm_KeyUp(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyUp
         On Error Resume Next
-        e.Handled = AppCommon.ProcessKeystroke(e.KeyValue, e.Shift, e.Control, e.Alt, Me)
+        e.Handled = AppCommon.ProcessKeystroke(e.KeyCode, e.Shift, e.Control, e.Alt, Me)
         If e.Handled = False Then
             ' Alt+Z resets the position only when the shared keystroke handler did not consume the
             ' key.

@@ -255,7 +255,7 @@ Friend Class frmBuySellSPX
     Private Sub frm_KeyUp(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles MyBase.KeyUp
         ' The shared keystroke handler gets first say. Only if it declines does an Alt+Z press
         ' reset the position.
-        e.Handled = ProcessKeystroke(CShort(e.KeyValue), e.Shift, e.Control, e.Alt, Me)
+        e.Handled = ProcessKeystroke(CShort(e.KeyCode), e.Shift, e.Control, e.Alt, Me)
         If e.Handled = False Then
             If LastKeyALTZ Then
                 ResetFormPosition()

@@ -1096,7 +1096,7 @@ Friend Class frmCloseConfirm
 
     Private Sub frm_KeyUp(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyUp
         On Error Resume Next
-        e.Handled = ProcessKeystroke(CShort(e.KeyValue), e.Shift, e.Control, e.Alt, Me)
+        e.Handled = ProcessKeystroke(CShort(e.KeyCode), e.Shift, e.Control, e.Alt, Me)
         If e.Handled = False Then
             ' When ProcessKeystroke does not take the key and LastKeyALTZ is set, the form moves
             ' to 0,0.

@@ -182,7 +182,7 @@ Friend Class frmDebugSnap
 
 
     Private Sub frm_KeyUp(sender As Object, e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyUp
-        e.Handled = AppCommon.ProcessKeystroke(e.KeyValue, e.Shift, e.Control, e.Alt, CType(Me, System.Windows.Forms.Form))    ' process quit, save, etc.
+        e.Handled = AppCommon.ProcessKeystroke(e.KeyCode, e.Shift, e.Control, e.Alt, CType(Me, System.Windows.Forms.Form))    ' process quit, save, etc.
         If Not e.Handled Then
             If LastKeyALTZ Then ResetFormPosition()
         End If

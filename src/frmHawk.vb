@@ -304,7 +304,7 @@ Friend Class frmHawk
     End Sub
 
     Private Sub frm_KeyUp(ByVal sender As Object, ByVal e As KeyEventArgs) Handles Me.KeyUp
-        e.Handled = AppCommon.ProcessKeystroke(CType(e.KeyValue, Short), e.Shift, e.Control, e.Alt, Me)
+        e.Handled = AppCommon.ProcessKeystroke(CType(e.KeyCode, Short), e.Shift, e.Control, e.Alt, Me)
         If e.Handled = False AndAlso AppCommon.LastKeyALTZ Then ResetFormPosition()
     End Sub
 

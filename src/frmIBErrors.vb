@@ -254,7 +254,7 @@ Friend Class frmIBErrors
     Private Sub frm_KeyUp(ByVal sender As Object, _
             ByVal e As System.Windows.Forms.KeyEventArgs) Handles MyBase.KeyUp
 
-        e.Handled = ProcessKeystroke(e.KeyValue, e.Shift, e.Control, e.Alt, Me)
+        e.Handled = ProcessKeystroke(e.KeyCode, e.Shift, e.Control, e.Alt, Me)
         If e.Handled = False AndAlso LastKeyALTZ Then ResetFormPosition()
 
     End Sub

@@ -106,7 +106,7 @@ Public Class frmMBox
     Private Sub frm_KeyUp(sender As Object, e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyUp
         On Error Resume Next
 
-        e.Handled = AppCommon.ProcessKeystroke(CShort(e.KeyValue), e.Shift, e.Control, e.Alt, Me)
+        e.Handled = AppCommon.ProcessKeystroke(CShort(e.KeyCode), e.Shift, e.Control, e.Alt, Me)
     End Sub
 
     Public Sub AppFormEvent(eType As FormEventTypes) Implements IAppEventsInterface.AppFormEvent

@@ -77,7 +77,7 @@ Public Class frmMain
 
     Private Sub frm_KeyUp(sender As Object, e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyUp
         ' KeyPreview is on, so keys reach this handler before the focused control.
-        e.Handled = ProcessKeystroke(e.KeyValue, e.Shift, e.Control, e.Alt, Me)
+        e.Handled = ProcessKeystroke(e.KeyCode, e.Shift, e.Control, e.Alt, Me)
 
         If e.Handled = False And LastKeyALTZ = True Then
             ResetFormPosition()

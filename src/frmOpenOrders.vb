@@ -613,7 +613,7 @@ Public Class frmOpenOrders
     Private Sub frm_KeyUp(sender As Object, e As KeyEventArgs) Handles Me.KeyUp
         ' Application-wide hotkeys are tried first. Alt+Z resets the position only if no hotkey
         ' handled the key.
-        e.Handled = AppCommon.ProcessKeystroke(e.KeyValue, e.Shift, e.Control, e.Alt, Me)
+        e.Handled = AppCommon.ProcessKeystroke(e.KeyCode, e.Shift, e.Control, e.Alt, Me)
         If Not e.Handled Then
             If AppCommon.LastKeyALTZ Then
                 ResetFormPosition()

@@ -1518,7 +1518,7 @@ Friend Class frmOptionQuad
         On Error Resume Next
 
         ' KeyPreview is on, so keystrokes reach here before the child controls.
-        e.Handled = AppCommon.ProcessKeystroke(e.KeyValue, e.Shift, e.Control, e.Alt, Me)
+        e.Handled = AppCommon.ProcessKeystroke(e.KeyCode, e.Shift, e.Control, e.Alt, Me)
         If e.Handled = False Then
             If AppCommon.LastKeyALTZ Then
                 ResetFormPosition()

@@ -864,7 +864,7 @@ Public Class frmOptionTabs
     End Sub
     Private Sub frm_KeyUp(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyUp
         On Error Resume Next
-        e.Handled = ProcessKeystroke(CShort(e.KeyValue), e.Shift, e.Control, e.Alt, Me)
+        e.Handled = ProcessKeystroke(CShort(e.KeyCode), e.Shift, e.Control, e.Alt, Me)
         If Not e.Handled Then
             ' Alt+Z that ProcessKeystroke did not handle puts the window at 0,0 at the default 300
             ' by 600 size.

@@ -621,7 +621,7 @@ Partial Friend Class frmOptionX
 
         ' The shared key handler goes first. ALT+Z moves this form to 0,0 only when that handler
         ' did not take the key.
-        e.Handled = AppCommon.ProcessKeystroke(CShort(e.KeyValue), e.Shift, e.Control, e.Alt, Me)
+        e.Handled = AppCommon.ProcessKeystroke(CShort(e.KeyCode), e.Shift, e.Control, e.Alt, Me)
         If Not e.Handled Then
             'passthrough is set to true, but we don't want to process the key.
 

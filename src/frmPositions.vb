@@ -559,7 +559,7 @@ Friend Class frmPositions
     Private Sub frm_KeyUp(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyUp
         ' KeyPreview is on, so the form sees keys before the grid. Alt+Z resets the position only
         ' when ProcessKeystroke did not take the key.
-        e.Handled = ProcessKeystroke(e.KeyValue, e.Shift, e.Control, e.Alt, Me)
+        e.Handled = ProcessKeystroke(e.KeyCode, e.Shift, e.Control, e.Alt, Me)
         If e.Handled = False Then
             If LastKeyALTZ Then ResetFormPosition()
         End If

@@ -145,7 +145,7 @@ Public Class frmShowData
     End Sub
     Private Sub frm_KeyUp(sender As System.Object, e As System.Windows.Forms.KeyEventArgs) Handles MyBase.KeyUp
         On Error Resume Next
-        e.Handled = ProcessKeystroke(e.KeyValue, e.Shift, e.Control, e.Alt, Me)
+        e.Handled = ProcessKeystroke(e.KeyCode, e.Shift, e.Control, e.Alt, Me)
         If e.Handled = False Then 'Handle default keystrokes here (not global func keystrokes)
             ' This is reached only when ProcessKeystroke did not handle the key. KeyPreview lets
             ' keys pressed in the grid arrive here.

@@ -216,7 +216,7 @@ Friend Class frmStockDebug
 
     End Sub
     Private Sub frm_KeyUp(sender As Object, e As KeyEventArgs) Handles Me.KeyUp
-        e.Handled = AppCommon.ProcessKeystroke(e.KeyValue, e.Shift, e.Control, e.Alt, Me)
+        e.Handled = AppCommon.ProcessKeystroke(e.KeyCode, e.Shift, e.Control, e.Alt, Me)
         If Not e.Handled Then
             ' ALT-Z is checked only when ProcessKeystroke did not handle the key.
             If AppCommon.LastKeyALTZ Then ResetFormPosition()
