@@ -145,7 +145,7 @@ Public Class frmShowData
     End Sub
     Private Sub frm_KeyUp(sender As System.Object, e As System.Windows.Forms.KeyEventArgs) Handles MyBase.KeyUp
         On Error Resume Next
-        e.Handled = ProcessKeystroke(e.KeyValue, e.Shift, e.Control, e.Alt, Me)
+        e.Handled = ProcessKeystroke(e.KeyCode, e.Shift, e.Control, e.Alt, Me)
         If e.Handled = False Then 'Handle default keystrokes here (not global func keystrokes)
             ' This is reached only when ProcessKeystroke did not handle the key. KeyPreview lets
             ' keys pressed in the grid arrive here.
@@ -220,9 +220,9 @@ Public Class frmShowData
 
         CurrentBackColor = Color.FromArgb(ColorIndex, ColorIndex, ColorIndex)
 
-        ' MarketSeconds is read as a packed 32-bit ARGB value, so its top byte sets the alpha of
-        ' the text colour.
-        CurrentForeColor = Color.FromArgb(MarketSeconds)
+        ' MarketSeconds is read as a packed 32-bit ARGB value; its alpha byte (0) is made opaque,
+        ' as Windows' grid text ignores it while Mono would draw nothing.
+        CurrentForeColor = Color.FromArgb(255, Color.FromArgb(MarketSeconds))
 
     End Sub
 End Class
