@@ -17,11 +17,6 @@ Namespace IB_Data_Feed.Tests
         Private Shared Sub Raise(c As Control, Name As String, e As EventArgs)
             c.GetType.GetMethod(Name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(c, {e})
         End Sub
-        ''' <summary>The program's default instance of a form (My.Forms), which its own code names.</summary>
-        Private Shared Function Frm(Of T As Form)() As T
-            Dim MyForms As Object = GetType(frmMain).Assembly.GetType("My.MyProject").GetProperty("Forms", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).GetValue(Nothing)
-            Return CType(MyForms.GetType.GetProperty(GetType(T).Name).GetValue(MyForms), T)
-        End Function
         Private Function RequestIDs(Code As String) As String
             Return F.Ui(Function() CType(HM.Stocks(Code), Stock).ReqID & " " & CType(BM.Items(Code), RTB).ReqID & " " & CType(TM.Items(Code), OneTick).ReqID)
         End Function
@@ -69,11 +64,11 @@ Namespace IB_Data_Feed.Tests
             F.Command(CommandCodes.ShowFocusBidAsk)
             For Each c As String In {"AAPL", "SPY"}
                 F.CurrentStock(c)
-                Assert.True(F.WaitFor(Function() CurrentStockCode = c AndAlso Frm(Of frmAsk)().Text = "Bid Ask " & c, 5))
+                Assert.True(F.WaitFor(Function() CurrentStockCode = c AndAlso Feed.Form(Of frmAsk)().Text = "Bid Ask " & c, 5))
                 Dim Low As Integer = If(c = "SPY", 500, 200)
-                Assert.True(F.WaitFor(Function() Val(Frm(Of frmAsk)().lBidPrice.Text) > Low AndAlso Val(Frm(Of frmAsk)().lAskPrice.Text) >= Val(Frm(Of frmAsk)().lBidPrice.Text) AndAlso Val(Frm(Of frmAsk)().lLastPrice.Text) > Low, 30), c & " prices")
+                Assert.True(F.WaitFor(Function() Val(Feed.Form(Of frmAsk)().lBidPrice.Text) > Low AndAlso Val(Feed.Form(Of frmAsk)().lAskPrice.Text) >= Val(Feed.Form(Of frmAsk)().lBidPrice.Text) AndAlso Val(Feed.Form(Of frmAsk)().lLastPrice.Text) > Low, 30), c & " prices")
             Next
-            F.Ui(Sub() Frm(Of frmAsk)().Close())
+            F.Ui(Sub() Feed.Form(Of frmAsk)().Close())
         End Sub
 
         ''' <summary>Job 17: clicks on a code in the feed summary send it back to the chart (left: change, right: mini chart),
@@ -84,8 +79,8 @@ Namespace IB_Data_Feed.Tests
             F.CurrentStock("SPY")
             F.Command(CommandCodes.ShowData)
             Dim Row As Integer = F.Ui(Function() HM.SlotForCode("AAPL")) - 1
-            Assert.True(F.WaitFor(Function() CStr(Frm(Of frmShowData)().grd.Rows(Row).Cells(0).Value) = "AAPL", 15))
-            Dim Click = Sub(b As MouseButtons) Raise(Frm(Of frmShowData)().grd, "OnCellMouseDown", New DataGridViewCellMouseEventArgs(0, Row, 1, 1, New MouseEventArgs(b, 1, 1, 1, 0)))
+            Assert.True(F.WaitFor(Function() CStr(Feed.Form(Of frmShowData)().grd.Rows(Row).Cells(0).Value) = "AAPL", 15))
+            Dim Click = Sub(b As MouseButtons) Raise(Feed.Form(Of frmShowData)().grd, "OnCellMouseDown", New DataGridViewCellMouseEventArgs(0, Row, 1, 1, New MouseEventArgs(b, 1, 1, 1, 0)))
             Dim Counter As Byte = F.Ui(Function() AppSharedMemory.SMHP.GetByte(AppCommon.HMLStockCode + 5))
             F.Ui(Sub()
                      RM.HasNewCurrentStock = True
@@ -100,7 +95,7 @@ Namespace IB_Data_Feed.Tests
             F.Ui(Sub() Click(MouseButtons.Right))
             Assert.Equal("AAPL", F.Ui(Function() AppSharedMemory.SMHP.GetString(AppCommon.HMLMiniCode, 5)).Trim)
             Assert.NotEqual(Mini, F.Ui(Function() AppSharedMemory.SMHP.GetByte(AppCommon.HMLMiniCode + 5)))
-            F.Ui(Sub() Frm(Of frmShowData)().Close())
+            F.Ui(Sub() Feed.Form(Of frmShowData)().Close())
         End Sub
 
         ''' <summary>Job 54: the feed summary lists each slot's history, 5-second bar and tick, in visible text.</summary>
@@ -108,10 +103,10 @@ Namespace IB_Data_Feed.Tests
         Public Sub FeedSummaryShowsEachSlot()
             StocksReady("SPY")
             F.Command(CommandCodes.ShowData)
-            Assert.True(F.WaitFor(Function() ShowDataVisible AndAlso Val(Frm(Of frmShowData)().grd.Rows(BM.SlotForCode("SPY") - 1).Cells(1).Value) > 500 AndAlso
-                                      Val(Frm(Of frmShowData)().grd.Rows(TM.SlotForCode("SPY") - 1).Cells(2).Value) > 500 AndAlso
-                                      Frm(Of frmShowData)().grd.Rows(TM.SlotForCode("SPY") - 1).Cells(2).Style.ForeColor.A = 255, 30))
-            F.Ui(Sub() Frm(Of frmShowData)().Close())
+            Assert.True(F.WaitFor(Function() ShowDataVisible AndAlso Val(Feed.Form(Of frmShowData)().grd.Rows(BM.SlotForCode("SPY") - 1).Cells(1).Value) > 500 AndAlso
+                                      Val(Feed.Form(Of frmShowData)().grd.Rows(TM.SlotForCode("SPY") - 1).Cells(2).Value) > 500 AndAlso
+                                      Feed.Form(Of frmShowData)().grd.Rows(TM.SlotForCode("SPY") - 1).Cells(2).Style.ForeColor.A = 255, 30))
+            F.Ui(Sub() Feed.Form(Of frmShowData)().Close())
         End Sub
 
         ''' <summary>Job 56: the stock monitor follows the current stock's ticks and 5-second bars.</summary>
@@ -120,9 +115,9 @@ Namespace IB_Data_Feed.Tests
             StocksReady("SPY")
             F.CurrentStock("SPY")
             F.Command(CommandCodes.ShowFocusMonitor)
-            Assert.True(F.WaitFor(Function() StockDebugVisible AndAlso Frm(Of frmStockDebug)().Text.StartsWith("Monitor - SPY") AndAlso
-                                      Frm(Of frmStockDebug)().lbTick.Items.Count > 2 AndAlso Frm(Of frmStockDebug)().lbRTB.Items.Count > 0, 30))
-            F.Ui(Sub() Frm(Of frmStockDebug)().Close())
+            Assert.True(F.WaitFor(Function() StockDebugVisible AndAlso Feed.Form(Of frmStockDebug)().Text.StartsWith("Monitor - SPY") AndAlso
+                                      Feed.Form(Of frmStockDebug)().lbTick.Items.Count > 2 AndAlso Feed.Form(Of frmStockDebug)().lbRTB.Items.Count > 0, 30))
+            F.Ui(Sub() Feed.Form(Of frmStockDebug)().Close())
         End Sub
 
         ''' <summary>Job 18: the chart's mood byte is taken, but the bad-mood picture is for the Luxury edition only.</summary>
@@ -131,10 +126,10 @@ Namespace IB_Data_Feed.Tests
             F.Command(CommandCodes.ShowFocusFastTrade)
             F.Ui(Sub() AppSharedMemory.SMIBI.WriteByte(1, 10))
             Assert.True(F.WaitFor(Function() RM.MarketMoodBits = 1, 5))
-            Assert.False(F.Ui(Function() Frm(Of FastTrade)().picMoodBad.Visible))
+            Assert.False(F.Ui(Function() Feed.Form(Of FastTrade)().picMoodBad.Visible))
             F.Ui(Sub()
                      AppSharedMemory.SMIBI.WriteByte(0, 10)
-                     Frm(Of FastTrade)().Close()
+                     Feed.Form(Of FastTrade)().Close()
                  End Sub)
         End Sub
 
@@ -142,18 +137,18 @@ Namespace IB_Data_Feed.Tests
         ''' without a window manager no window takes the focus, so that part is not checked.)</summary>
         <Fact>
         Public Sub CommandByteActsOnChange()
-            F.Ui(Sub() If ErrorListVisible Then Frm(Of frmIBErrors)().Close())
+            F.Ui(Sub() If ErrorListVisible Then Feed.Form(Of frmIBErrors)().Close())
             F.Command(CommandCodes.ShowFocusIBErrors)
-            Assert.True(F.Ui(Function() ErrorListVisible AndAlso Frm(Of frmIBErrors)().Visible))
+            Assert.True(F.Ui(Function() ErrorListVisible AndAlso Feed.Form(Of frmIBErrors)().Visible))
             F.Ui(Sub()
-                     Frm(Of frmIBErrors)().Close()
+                     Feed.Form(Of frmIBErrors)().Close()
                      AppSharedMemory.SMIBI.WriteByte(CommandCodes.ShowFocusIBErrors, 13)
                  End Sub)
             Thread.Sleep(2500)
             Assert.False(F.Ui(Function() ErrorListVisible))
             F.Command(CommandCodes.ShowFocusIBErrors)
-            Assert.True(F.Ui(Function() ErrorListVisible AndAlso Frm(Of frmIBErrors)().Visible))
-            F.Ui(Sub() Frm(Of frmIBErrors)().Close())
+            Assert.True(F.Ui(Function() ErrorListVisible AndAlso Feed.Form(Of frmIBErrors)().Visible))
+            F.Ui(Sub() Feed.Form(Of frmIBErrors)().Close())
         End Sub
 
         ''' <summary>Jobs 22, 58, 59: a spoken notice goes to the chart's speech block and the audio log only while the log
@@ -167,15 +162,15 @@ Namespace IB_Data_Feed.Tests
             F.Command(CommandCodes.KeyStrokeCancelAllPendingOrders)
             Assert.NotEqual(Index, F.Ui(Function() AppSharedMemory.SMHP.GetByte(980003)))
             Assert.Equal(Said, F.Ui(Function() AppSharedMemory.SMHP.GetString(980005, AppSharedMemory.SMHP.GetByte(980004))))
-            Assert.Equal(Said, F.Ui(Function() Frm(Of frmAudioLog)().grd.Rows(Frm(Of frmAudioLog)().grd.RowCount - 1).Cells(1).Value))
-            Assert.True(F.Ui(Function() Frm(Of frmMBox)().Visible AndAlso Frm(Of frmMBox)().Text = "Cancel Orders" AndAlso Frm(Of frmMBox)().lblMessage.Text = Said))
+            Assert.Equal(Said, F.Ui(Function() Feed.Form(Of frmAudioLog)().grd.Rows(Feed.Form(Of frmAudioLog)().grd.RowCount - 1).Cells(1).Value))
+            Assert.True(F.Ui(Function() Feed.Form(Of frmMBox)().Visible AndAlso Feed.Form(Of frmMBox)().Text = "Cancel Orders" AndAlso Feed.Form(Of frmMBox)().lblMessage.Text = Said))
             Assert.True(F.WaitFor(Function() Not Application.OpenForms.OfType(Of frmMBox).Any, 10), "the notice did not fade out")
             Index = F.Ui(Function() AppSharedMemory.SMHP.GetByte(980003))
-            F.Ui(Sub() Frm(Of frmAudioLog)().Close())
+            F.Ui(Sub() Feed.Form(Of frmAudioLog)().Close())
             F.Command(CommandCodes.KeyStrokeCancelAllPendingOrders)
             Assert.Equal(Index, F.Ui(Function() AppSharedMemory.SMHP.GetByte(980003)))
             Assert.True(F.Ui(Function() Application.OpenForms.OfType(Of frmMBox).Any))
-            F.Ui(Sub() Frm(Of frmBuySellSettings)().Close())
+            F.Ui(Sub() Feed.Form(Of frmBuySellSettings)().Close())
         End Sub
 
         ''' <summary>Jobs 23, 55: an unknown symbol's IB error (200) reaches the chart's error block; the error list leaves
@@ -185,7 +180,7 @@ Namespace IB_Data_Feed.Tests
             StocksReady("SPY", "ZZZQ")
             Assert.True(F.WaitFor(Function() AppSharedMemory.SMIBO.GetInt32(11) = 200 AndAlso AppSharedMemory.SMIBO.GetString(15, 100).StartsWith("No security definition"), 10))
             Assert.True(F.WaitFor(Function() IBErrors.Count = 0, 5))
-            Dim Rows = Function() Frm(Of frmIBErrors)().grd.Rows.Cast(Of DataGridViewRow)
+            Dim Rows = Function() Feed.Form(Of frmIBErrors)().grd.Rows.Cast(Of DataGridViewRow)
             Assert.DoesNotContain(F.Ui(Function() Rows().Select(Function(r) CStr(r.Cells(1).Value)).ToList), Function(c) c = "200")
             Assert.True(F.WaitFor(Function() Rows().Any(Function(r) CStr(r.Cells(1).Value) = "ZZZQ" AndAlso CStr(r.Cells(3).Value) = "RTB Stale/missing from IB"), 150))
             F.Stocks("SPY")
@@ -217,17 +212,17 @@ Namespace IB_Data_Feed.Tests
             F.Command(CommandCodes.ShowFocusMonitor)
             F.Ui(Sub()
                      AppSharedMemory.SMHP.WriteByte(0, 980255)
-                     Frm(Of frmIBErrors)().Location = New Point(300, 200)
-                     Frm(Of frmStockDebug)().Location = New Point(305, 196)
+                     Feed.Form(Of frmIBErrors)().Location = New Point(300, 200)
+                     Feed.Form(Of frmStockDebug)().Location = New Point(305, 196)
                  End Sub)
             F.Command(CommandCodes.AlignWindows)
-            Assert.Equal(F.Ui(Function() Frm(Of frmIBErrors)().Location), F.Ui(Function() Frm(Of frmStockDebug)().Location))
-            F.Ui(Sub() Frm(Of frmStockDebug)().WindowState = FormWindowState.Minimized)
+            Assert.Equal(F.Ui(Function() Feed.Form(Of frmIBErrors)().Location), F.Ui(Function() Feed.Form(Of frmStockDebug)().Location))
+            F.Ui(Sub() Feed.Form(Of frmStockDebug)().WindowState = FormWindowState.Minimized)
             F.Command(CommandCodes.RestoreWindows)
-            Assert.True(F.Ui(Function() Frm(Of frmIBErrors)().Location = Point.Empty AndAlso Frm(Of frmStockDebug)().Location = Point.Empty AndAlso Frm(Of frmStockDebug)().WindowState = FormWindowState.Normal))
+            Assert.True(F.Ui(Function() Feed.Form(Of frmIBErrors)().Location = Point.Empty AndAlso Feed.Form(Of frmStockDebug)().Location = Point.Empty AndAlso Feed.Form(Of frmStockDebug)().WindowState = FormWindowState.Normal))
             F.Ui(Sub()
-                     Frm(Of frmIBErrors)().Close()
-                     Frm(Of frmStockDebug)().Close()
+                     Feed.Form(Of frmIBErrors)().Close()
+                     Feed.Form(Of frmStockDebug)().Close()
                  End Sub)
         End Sub
 
@@ -239,14 +234,14 @@ Namespace IB_Data_Feed.Tests
             For Each c As CommandCodes In {CommandCodes.ShowFocusFastTrade, CommandCodes.ShowFocusPositions, CommandCodes.ShowFocusOptionQuad, CommandCodes.DarkMode}
                 F.Command(c)
             Next
-            Dim Backs = Function() {Frm(Of frmPositions)().BackColor, Frm(Of frmOptionQuad)().BackColor, Frm(Of FastTrade)().BackColor}
+            Dim Backs = Function() {Feed.Form(Of frmPositions)().BackColor, Feed.Form(Of frmOptionQuad)().BackColor, Feed.Form(Of FastTrade)().BackColor}
             Assert.Equal({DarkBackColor, DarkBackColor, Color.FromArgb(44, 44, 44)}, F.Ui(Backs))
             F.Command(CommandCodes.LightMode)
             Assert.Equal({SystemColors.Control, SystemColors.Control, Color.FromArgb(44, 44, 44)}, F.Ui(Backs))
             F.Ui(Sub()
-                     Frm(Of frmPositions)().Close()
-                     Frm(Of frmOptionQuad)().Close()
-                     Frm(Of FastTrade)().Close()
+                     Feed.Form(Of frmPositions)().Close()
+                     Feed.Form(Of frmOptionQuad)().Close()
+                     Feed.Form(Of FastTrade)().Close()
                  End Sub)
         End Sub
     End Class
