@@ -199,8 +199,9 @@ Namespace IB_Data_Feed
 			CurrentTrackVolume = tv : ActiveStock = tv.Code : msngLastPrice = 0 'Always get last price for All TV slots!
 			If tv.BlockNumber >= 0 Then
 				' The same block and rollover are already in place, so nothing is to be done.
-				' Otherwise BlockNumber -1 forces a new lookup.
-				If OptionRolloverDays = tv.RolloverDays Then Exit Sub
+				' Otherwise BlockNumber -1 forces a new lookup. A block picked before its
+				' contracts came in has no options yet and is looked up again.
+				If OptionRolloverDays = tv.RolloverDays And tv.ActiveCount > 0 Then Exit Sub
 				tv.BlockNumber = -1
 			End If
 			Dim vOptionList As OptionList : Dim intBlockNumber As Integer = -1

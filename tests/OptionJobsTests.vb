@@ -1,0 +1,144 @@
+Imports System.Drawing
+Imports System.Reflection
+Imports Microsoft.Win32
+
+Namespace IB_Data_Feed.Tests
+    <Collection("2 Feed")>
+    Public Class OptionJobsTests
+        Private ReadOnly F As Feed
+        Public Sub New(f As Feed)
+            Me.F = f
+        End Sub
+
+        ''' <summary>The program's default instance of a form (My.Forms), as its own code names it.</summary>
+        Private Shared Function Form(Of T As Form)() As T
+            Dim MyForms As Object = GetType(frmMain).Assembly.GetType("My.MyProject").GetProperty("Forms", BindingFlags.NonPublic Or BindingFlags.Static).GetValue(Nothing)
+            Return CType(MyForms.GetType.GetProperty(GetType(T).Name).GetValue(MyForms), T)
+        End Function
+
+        ''' <summary>SPY as the chart's current stock, waiting for its option chain (job 28).</summary>
+        Private Function SpyChain() As OptionList
+            F.Stocks("SPY", "AAPL", "SPX")
+            F.CurrentStock("SPY")
+            Assert.True(F.WaitFor(Function() AppCommon.CurrentStockCode = "SPY", 10))
+            Assert.True(F.WaitFor(Function() AppCommon.OLM.OptionLists.Contains("SPY") AndAlso CType(AppCommon.OLM.OptionLists("SPY"), OptionList).Calls(0).Count > 0, 120), "no SPY option contracts")
+            Return F.Ui(Function() CType(AppCommon.OLM.OptionLists("SPY"), OptionList))
+        End Function
+
+        ''' <summary>An owner's subscribed option of a stock that has a price (job 29).</summary>
+        Private Function Quoted(Owner As Integer, Code As String) As Boolean
+            With AppCommon.OSM
+                Return .ConIDList.Any(Function(kv) kv.Value.Contains(Owner) AndAlso .Items(kv.Key).StockCode = Code AndAlso .Items(kv.Key).ReqID > 0 AndAlso .Items(kv.Key).LastPrice > 0)
+            End With
+        End Function
+
+        ''' <summary>Jobs 28, 29, 43, 44 (issue 6): the option chain reaches Option List, Quad and Fast Trade with quotes.</summary>
+        <Fact>
+        Public Sub OptionChainReachesListQuadAndFastTrade()
+            Dim L As OptionList = SpyChain()
+            F.Command(CommandCodes.ShowFocusOptionList)
+            F.Command(CommandCodes.ShowFocusOptionQuad)
+            F.Command(CommandCodes.ShowFocusFastTrade)
+            Assert.True(F.WaitFor(Function() Form(Of frmOptionList)().Text = "Option List for SPY" AndAlso Form(Of frmOptionList)().grd.Rows.Cast(Of DataGridViewRow).Any(Function(r) r.Cells.Cast(Of DataGridViewCell).Any(Function(c) L.Calls(0).Cast(Of OptionInfo).Any(Function(o) Equals(c.Value, o.OptCode)))), 30), "no option code in Option List")
+            Assert.True(F.WaitFor(Function() Form(Of frmOptionQuad)().Text = "Option Quad SPY" AndAlso Quoted(AppCommon.QuadOFID, "SPY"), 120), "no quad quote")
+            ' Fast Trade follows its SPX lock (on by default) or the current stock.
+            Assert.True(F.WaitFor(Function() Quoted(AppCommon.FastOFID, "SPX") OrElse Quoted(AppCommon.FastOFID, "SPY"), 120), "no Fast Trade quote")
+            F.Ui(Sub()
+                     Form(Of frmOptionList)().Close()
+                     Form(Of frmOptionQuad)().Close()
+                     Form(Of FastTrade)().Close()
+                 End Sub)
+        End Sub
+
+        ''' <summary>Job 45 (issue 12): one tab per expiry, a tab click shows that expiry's strikes, tab text follows dark mode.</summary>
+        <Fact>
+        Public Sub OptionTabsShowOneTabPerExpiry()
+            Dim L As OptionList = SpyChain()
+            F.Command(CommandCodes.ShowFocusOptionTabs)
+            Assert.True(F.WaitFor(Function() Form(Of frmOptionTabs)().tgTabs.TabCount = L.MaxBlocks AndAlso L.MaxBlocks >= 2 AndAlso L.Calls(1).Count > 0, 60), "tabs")
+            Dim Codes = Function(b As Integer) L.Calls(b).Cast(Of OptionInfo).Select(Function(o) o.OptCode).ToList
+            Dim Shown = Function() Form(Of frmOptionTabs)().grd.Rows.Cast(Of DataGridViewRow).Where(Function(r) r.Visible AndAlso r.Cells(0).Value IsNot Nothing).Select(Function(r) CStr(r.Cells(0).Value)).ToList
+            For Each b As Integer In {1, 0}
+                F.Ui(Sub()
+                         Form(Of frmOptionTabs)().tgTabs.SelectedIndex = b
+                         GetType(Control).GetMethod("OnMouseClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Form(Of frmOptionTabs)().tgTabs, {New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0)})
+                     End Sub)
+                Assert.True(F.WaitFor(Function() Shown().Count > 0 AndAlso Shown().All(Function(c) Codes(b).Contains(c)), 10), "tab " & b)
+                Assert.True(F.WaitFor(Function() Quoted(AppCommon.TabsOFID, "SPY"), 120), "no tab quote")
+            Next
+            F.Command(CommandCodes.DarkMode)
+            Assert.Equal(Color.AntiqueWhite, F.Ui(Function() Form(Of frmOptionTabs)().tgTabs.DisplayStyleProvider.TextColor))
+            F.Command(CommandCodes.LightMode)
+            Assert.Equal(SystemColors.ControlText, F.Ui(Function() Form(Of frmOptionTabs)().tgTabs.DisplayStyleProvider.TextColor))
+            F.Ui(Sub() Form(Of frmOptionTabs)().Close())
+        End Sub
+
+        ''' <summary>Jobs 41, 42: an option's stamp window shows its quote; Show all stamps restores it.</summary>
+        <Fact>
+        Public Sub OptionStampShowsQuoteAndShowAllStampsRestoresIt()
+            Dim L As OptionList = SpyChain()
+            Dim o As OptionInfo = F.Ui(Function() CType(L.Calls(0)(1), OptionInfo))
+            F.Ui(Sub() AppCommon.OSM.StartOptionX(o.OptCode, "SPY", False))
+            Dim X = Function() Application.OpenForms.OfType(Of frmOptionX).FirstOrDefault(Function(w) w.Text.StartsWith("SPY " & FormatNumber(o.Strike, 2, 0, 0, 0) & " CALL"))
+            Assert.True(F.WaitFor(Function() X() IsNot Nothing AndAlso AppCommon.OSM.Items(o.ConId).LastPrice > 0, 120), "no stamp quote")
+            F.Ui(Sub() X().WindowState = FormWindowState.Minimized)
+            F.Command(CommandCodes.ShowFocusOptionStamps)
+            Assert.Equal(FormWindowState.Normal, F.Ui(Function() X().WindowState))
+            F.Ui(Sub() X().Close())
+            Assert.True(F.WaitFor(Function() X() Is Nothing, 5))
+        End Sub
+
+        ''' <summary>Job 57: the diagnostics window lists the option requests.</summary>
+        <Fact>
+        Public Sub DebugSnapListsOptionRequests()
+            SpyChain()
+            F.Command(CommandCodes.ShowFocusOptionQuad)
+            F.Command(CommandCodes.DebugSnap)
+            Assert.True(F.WaitFor(Function() Form(Of frmDebugSnap)().Visible AndAlso Form(Of frmDebugSnap)().grd.RowCount > 0 AndAlso Form(Of frmDebugSnap)().lblSFIDs.Text.StartsWith("Requests:"), 120), "empty diagnostics")
+            F.Ui(Sub()
+                     Form(Of frmDebugSnap)().Close()
+                     Form(Of frmOptionQuad)().Close()
+                 End Sub)
+        End Sub
+
+        ''' <summary>Jobs 19, 20: a hawk list subscribes options of a stock no window shows, and the gem block lists the stocks.</summary>
+        <Fact>
+        Public Sub HawkListWatchesOptionsAndExportsGems()
+            SpyChain()
+            F.WriteArea(Feed.HawkArea, Feed.StockAreaLength, "SPY,AAPL", 14)
+            Assert.True(F.WaitFor(Function() AppCommon.HLM.Stocks.ContainsKey("AAPL") AndAlso Quoted(AppCommon.HawkOFID, "AAPL"), 150), "no hawk quote")
+            Assert.True(F.WaitFor(Function()
+                                      Dim g As String = AppSharedMemory.SMHP.GetString(981877, 480)
+                                      Return AppSharedMemory.SMHP.GetByte(981876) > 0 AndAlso g.Contains("AAPL") AndAlso g.Contains("SPY")
+                                  End Function, 10), "no gem block")
+            F.Ui(Sub() AppSharedMemory.SMIBI.WriteByte(0, 14))
+        End Sub
+
+        ''' <summary>Job 30: rollover, quad flash and bid/ask markers are read from the registry.</summary>
+        <Fact>
+        Public Sub OptionDisplaySettingsAreRead()
+            Const Key As String = "HKEY_CURRENT_USER\Software\ZalroRa\IBSnapSlots"
+            Registry.SetValue(Key, "Rollover", "5")
+            Registry.SetValue(Key, "QuadFlash", "N")
+            Registry.SetValue(Key, "BAMarkers", "Y")
+            F.Ui(Sub() AppCommon.OSM.GetRolloverSettings())
+            Assert.Equal(Tuple.Create(1, False, True), F.Ui(Function() Tuple.Create(AppCommon.OptionRolloverDays, AppCommon.OptionQuadFlash, AppCommon.OptionBidAskMarkers)))
+            For Each v As String In {"Rollover", "QuadFlash", "BAMarkers"}
+                Registry.CurrentUser.OpenSubKey("Software\ZalroRa\IBSnapSlots", True).DeleteValue(v)
+            Next
+            F.Ui(Sub() AppCommon.OSM.GetRolloverSettings())
+            Assert.Equal(Tuple.Create(0, True, False), F.Ui(Function() Tuple.Create(AppCommon.OptionRolloverDays, AppCommon.OptionQuadFlash, AppCommon.OptionBidAskMarkers)))
+        End Sub
+
+        ''' <summary>Issue 12: Fast Sim Trade's four option panels rescale with the window.</summary>
+        <Fact>
+        Public Sub FastSimTradePanelsRescale()
+            F.Command(CommandCodes.ShowFocusFastSimTrade)
+            Assert.True(F.WaitFor(Function() Form(Of FastSimTrade)().Visible, 10))
+            Dim Before As Single = F.Ui(Function() Form(Of FastSimTrade)().OpCall1.lblLast.Font.Size)
+            F.Ui(Sub() Form(Of FastSimTrade)().Size = New Size(Form(Of FastSimTrade)().Width * 2, Form(Of FastSimTrade)().Height * 2))
+            Assert.True(F.WaitFor(Function() Form(Of FastSimTrade)().OpCall1.lblLast.Font.Size > Before * 1.5 AndAlso Form(Of FastSimTrade)().OPPut2.lblLast.Font.Size > Before * 1.5, 5), "panels kept their size")
+            F.Ui(Sub() Form(Of FastSimTrade)().Close())
+        End Sub
+    End Class
+End Namespace
