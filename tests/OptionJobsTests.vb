@@ -10,12 +10,6 @@ Namespace IB_Data_Feed.Tests
             Me.F = f
         End Sub
 
-        ''' <summary>The program's default instance of a form (My.Forms), as its own code names it.</summary>
-        Private Shared Function Form(Of T As Form)() As T
-            Dim MyForms As Object = GetType(frmMain).Assembly.GetType("My.MyProject").GetProperty("Forms", BindingFlags.NonPublic Or BindingFlags.Static).GetValue(Nothing)
-            Return CType(MyForms.GetType.GetProperty(GetType(T).Name).GetValue(MyForms), T)
-        End Function
-
         ''' <summary>SPY as the chart's current stock, waiting for its option chain (job 28).</summary>
         Private Function SpyChain() As OptionList
             F.Stocks("SPY", "AAPL", "SPX")
@@ -39,14 +33,14 @@ Namespace IB_Data_Feed.Tests
             F.Command(CommandCodes.ShowFocusOptionList)
             F.Command(CommandCodes.ShowFocusOptionQuad)
             F.Command(CommandCodes.ShowFocusFastTrade)
-            Assert.True(F.WaitFor(Function() Form(Of frmOptionList)().Text = "Option List for SPY" AndAlso Form(Of frmOptionList)().grd.Rows.Cast(Of DataGridViewRow).Any(Function(r) r.Cells.Cast(Of DataGridViewCell).Any(Function(c) L.Calls(0).Cast(Of OptionInfo).Any(Function(o) Equals(c.Value, o.OptCode)))), 30), "no option code in Option List")
-            Assert.True(F.WaitFor(Function() Form(Of frmOptionQuad)().Text = "Option Quad SPY" AndAlso Quoted(AppCommon.QuadOFID, "SPY"), 120), "no quad quote")
+            Assert.True(F.WaitFor(Function() Feed.Form(Of frmOptionList)().Text = "Option List for SPY" AndAlso Feed.Form(Of frmOptionList)().grd.Rows.Cast(Of DataGridViewRow).Any(Function(r) r.Cells.Cast(Of DataGridViewCell).Any(Function(c) L.Calls(0).Cast(Of OptionInfo).Any(Function(o) Equals(c.Value, o.OptCode)))), 30), "no option code in Option List")
+            Assert.True(F.WaitFor(Function() Feed.Form(Of frmOptionQuad)().Text = "Option Quad SPY" AndAlso Quoted(AppCommon.QuadOFID, "SPY"), 120), "no quad quote")
             ' Fast Trade follows its SPX lock (on by default) or the current stock.
             Assert.True(F.WaitFor(Function() Quoted(AppCommon.FastOFID, "SPX") OrElse Quoted(AppCommon.FastOFID, "SPY"), 120), "no Fast Trade quote")
             F.Ui(Sub()
-                     Form(Of frmOptionList)().Close()
-                     Form(Of frmOptionQuad)().Close()
-                     Form(Of FastTrade)().Close()
+                     Feed.Form(Of frmOptionList)().Close()
+                     Feed.Form(Of frmOptionQuad)().Close()
+                     Feed.Form(Of FastTrade)().Close()
                  End Sub)
         End Sub
 
@@ -55,22 +49,22 @@ Namespace IB_Data_Feed.Tests
         Public Sub OptionTabsShowOneTabPerExpiry()
             Dim L As OptionList = SpyChain()
             F.Command(CommandCodes.ShowFocusOptionTabs)
-            Assert.True(F.WaitFor(Function() Form(Of frmOptionTabs)().tgTabs.TabCount = L.MaxBlocks AndAlso L.MaxBlocks >= 2 AndAlso L.Calls(1).Count > 0, 60), "tabs")
+            Assert.True(F.WaitFor(Function() Feed.Form(Of frmOptionTabs)().tgTabs.TabCount = L.MaxBlocks AndAlso L.MaxBlocks >= 2 AndAlso L.Calls(1).Count > 0, 60), "tabs")
             Dim Codes = Function(b As Integer) L.Calls(b).Cast(Of OptionInfo).Select(Function(o) o.OptCode).ToList
-            Dim Shown = Function() Form(Of frmOptionTabs)().grd.Rows.Cast(Of DataGridViewRow).Where(Function(r) r.Visible AndAlso r.Cells(0).Value IsNot Nothing).Select(Function(r) CStr(r.Cells(0).Value)).ToList
+            Dim Shown = Function() Feed.Form(Of frmOptionTabs)().grd.Rows.Cast(Of DataGridViewRow).Where(Function(r) r.Visible AndAlso r.Cells(0).Value IsNot Nothing).Select(Function(r) CStr(r.Cells(0).Value)).ToList
             For Each b As Integer In {1, 0}
                 F.Ui(Sub()
-                         Form(Of frmOptionTabs)().tgTabs.SelectedIndex = b
-                         GetType(Control).GetMethod("OnMouseClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Form(Of frmOptionTabs)().tgTabs, {New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0)})
+                         Feed.Form(Of frmOptionTabs)().tgTabs.SelectedIndex = b
+                         GetType(Control).GetMethod("OnMouseClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Feed.Form(Of frmOptionTabs)().tgTabs, {New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0)})
                      End Sub)
                 Assert.True(F.WaitFor(Function() Shown().Count > 0 AndAlso Shown().All(Function(c) Codes(b).Contains(c)), 10), "tab " & b)
                 Assert.True(F.WaitFor(Function() Quoted(AppCommon.TabsOFID, "SPY"), 120), "no tab quote")
             Next
             F.Command(CommandCodes.DarkMode)
-            Assert.Equal(Color.AntiqueWhite, F.Ui(Function() Form(Of frmOptionTabs)().tgTabs.DisplayStyleProvider.TextColor))
+            Assert.Equal(Color.AntiqueWhite, F.Ui(Function() Feed.Form(Of frmOptionTabs)().tgTabs.DisplayStyleProvider.TextColor))
             F.Command(CommandCodes.LightMode)
-            Assert.Equal(SystemColors.ControlText, F.Ui(Function() Form(Of frmOptionTabs)().tgTabs.DisplayStyleProvider.TextColor))
-            F.Ui(Sub() Form(Of frmOptionTabs)().Close())
+            Assert.Equal(SystemColors.ControlText, F.Ui(Function() Feed.Form(Of frmOptionTabs)().tgTabs.DisplayStyleProvider.TextColor))
+            F.Ui(Sub() Feed.Form(Of frmOptionTabs)().Close())
         End Sub
 
         ''' <summary>Jobs 41, 42: an option's stamp window shows its quote; Show all stamps restores it.</summary>
@@ -94,10 +88,10 @@ Namespace IB_Data_Feed.Tests
             SpyChain()
             F.Command(CommandCodes.ShowFocusOptionQuad)
             F.Command(CommandCodes.DebugSnap)
-            Assert.True(F.WaitFor(Function() Form(Of frmDebugSnap)().Visible AndAlso Form(Of frmDebugSnap)().grd.RowCount > 0 AndAlso Form(Of frmDebugSnap)().lblSFIDs.Text.StartsWith("Requests:"), 120), "empty diagnostics")
+            Assert.True(F.WaitFor(Function() Feed.Form(Of frmDebugSnap)().Visible AndAlso Feed.Form(Of frmDebugSnap)().grd.RowCount > 0 AndAlso Feed.Form(Of frmDebugSnap)().lblSFIDs.Text.StartsWith("Requests:"), 120), "empty diagnostics")
             F.Ui(Sub()
-                     Form(Of frmDebugSnap)().Close()
-                     Form(Of frmOptionQuad)().Close()
+                     Feed.Form(Of frmDebugSnap)().Close()
+                     Feed.Form(Of frmOptionQuad)().Close()
                  End Sub)
         End Sub
 
@@ -134,11 +128,11 @@ Namespace IB_Data_Feed.Tests
         <Fact>
         Public Sub FastSimTradePanelsRescale()
             F.Command(CommandCodes.ShowFocusFastSimTrade)
-            Assert.True(F.WaitFor(Function() Form(Of FastSimTrade)().Visible, 10))
-            Dim Before As Single = F.Ui(Function() Form(Of FastSimTrade)().OpCall1.lblLast.Font.Size)
-            F.Ui(Sub() Form(Of FastSimTrade)().Size = New Size(Form(Of FastSimTrade)().Width * 2, Form(Of FastSimTrade)().Height * 2))
-            Assert.True(F.WaitFor(Function() Form(Of FastSimTrade)().OpCall1.lblLast.Font.Size > Before * 1.5 AndAlso Form(Of FastSimTrade)().OPPut2.lblLast.Font.Size > Before * 1.5, 5), "panels kept their size")
-            F.Ui(Sub() Form(Of FastSimTrade)().Close())
+            Assert.True(F.WaitFor(Function() Feed.Form(Of FastSimTrade)().Visible, 10))
+            Dim Before As Single = F.Ui(Function() Feed.Form(Of FastSimTrade)().OpCall1.lblLast.Font.Size)
+            F.Ui(Sub() Feed.Form(Of FastSimTrade)().Size = New Size(Feed.Form(Of FastSimTrade)().Width * 2, Feed.Form(Of FastSimTrade)().Height * 2))
+            Assert.True(F.WaitFor(Function() Feed.Form(Of FastSimTrade)().OpCall1.lblLast.Font.Size > Before * 1.5 AndAlso Feed.Form(Of FastSimTrade)().OPPut2.lblLast.Font.Size > Before * 1.5, 5), "panels kept their size")
+            F.Ui(Sub() Feed.Form(Of FastSimTrade)().Close())
         End Sub
     End Class
 End Namespace
