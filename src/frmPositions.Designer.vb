@@ -68,6 +68,7 @@ Partial Class frmPositions
         '
         'grd
         '
+        Me.grd.AllowUserToAddRows = False
         Me.grd.AllowUserToOrderColumns = True
         Me.grd.ColumnHeadersHeightSizeMode = System.Windows.Forms.DataGridViewColumnHeadersHeightSizeMode.AutoSize
         Me.grd.Columns.AddRange(New System.Windows.Forms.DataGridViewColumn() {Me.cAccount, Me.Base, Me.Strike, Me.Symbol, Me.Held, Me.CP, Me.AvgCost, Me.Total, Me.Gain, Me.GridPercent, Me.Pending, Me.cCancel, Me.cClose, Me.CloseAll, Me.cDump, Me.DumpAll, Me.ConID})
