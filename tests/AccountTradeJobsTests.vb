@@ -37,6 +37,16 @@ Namespace IB_Data_Feed.Tests
                 Return MyForms.FastTrade
             End Get
         End Property
+        Private Shared ReadOnly Property frmATStatus As frmATStatus
+            Get
+                Return MyForms.frmATStatus
+            End Get
+        End Property
+        Private Shared ReadOnly Property FastSimTrade As FastSimTrade
+            Get
+                Return MyForms.FastSimTrade
+            End Get
+        End Property
         Private Shared ReadOnly Property frmMBox As frmMBox
             Get
                 Return MyForms.frmMBox
@@ -190,6 +200,45 @@ Namespace IB_Data_Feed.Tests
                      frmAccount.Close()
                      FastTrade.Close()
                  End Sub)
+        End Sub
+
+        ''' <summary>Job 53: a Fast Sim Trade BUY holds one contract at the ask and sends no order.</summary>
+        <Fact>
+        Public Sub FastSimTradeBuyHoldsOneWithoutOrder()
+            F.Stocks("SPY", "SPX")
+            F.Command(CommandCodes.ShowFocusFastSimTrade)
+            Assert.True(F.WaitFor(Function() FastSimTradeVisible AndAlso FastSimTrade.OpCall1.CONID > 0 AndAlso OSM.Items.ContainsKey(FastSimTrade.OpCall1.CONID) AndAlso
+                                      OSM.Items(FastSimTrade.OpCall1.CONID).Ask > 0.01, 150), "no SIM Trade option panels")
+            Dim orders As Integer = F.Ui(Function() IBOM.AllOrderDetails.Count)
+            F.Ui(Sub()
+                     Press(FastSimTrade.OpCall1)
+                     Press(FastSimTrade.butBUY)
+                 End Sub)
+            Assert.True(F.WaitFor(Function() FastSimTrade.lblPosition.Text.Contains("Contracts: 1 Call"), 10), F.Ui(Function() FastSimTrade.lblPosition.Text))
+            Assert.Equal(orders, F.Ui(Function() IBOM.AllOrderDetails.Count))
+            F.Ui(Sub() FastSimTrade.Close())
+        End Sub
+
+        ''' <summary>Job 51: ATShowStatus opens the auto-trade status, which logs the auto-trader's
+        ''' commands from SMAT and exports the open trade window's options to SMATOut.</summary>
+        <Fact>
+        Public Sub AutoTradeStatusTakesCommandsAndExports()
+            F.Stocks("SPY", "SPX")
+            F.Command(CommandCodes.ShowFocusFastSimTrade)
+            F.Command(CommandCodes.ATShowStatus)
+            Assert.True(F.WaitFor(Function() frmATStatus.Visible, 10))
+            Dim counter As Byte = F.Ui(Function() AppSharedMemory.SMATOut.GetByte(7))
+            F.Ui(Sub()
+                     With AppSharedMemory.SMAT
+                         .WriteByte(1, 5)
+                         .WriteByte(45, 6)
+                         .WriteByte(CByte(.GetByte(0) Mod 255 + 1), 0)
+                     End With
+                 End Sub)
+            Assert.True(F.WaitFor(Function() frmATStatus.grd.Rows.Cast(Of DataGridViewRow).Any(Function(r) CStr(r.Cells(3).Value) = "Set Delta 45"), 10))
+            Assert.True(F.WaitFor(Function() AppSharedMemory.SMATOut.GetByte(7) <> counter, 150), "no SMATOut export")
+            F.Command(CommandCodes.ATCloseStatus)
+            F.Ui(Sub() FastSimTrade.Close())
         End Sub
     End Class
 End Namespace
