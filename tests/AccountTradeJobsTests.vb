@@ -10,54 +10,42 @@ Namespace IB_Data_Feed.Tests
             Me.F = f
         End Sub
 
-        ' The program's default form instances (My.Forms), which its own code names; per thread, so read
-        ' on the UI thread each time (a closed form is made anew on the next use).
-        Private Shared ReadOnly Property MyForms As Object
-            Get
-                Return GetType(frmMain).Assembly.GetType("My.MyProject").GetProperty("Forms", BindingFlags.NonPublic Or BindingFlags.Static).GetValue(Nothing)
-            End Get
-        End Property
+        ' The program's default form instances, read on the UI thread each time (a closed form is made anew).
         Private Shared ReadOnly Property frmAccount As frmAccount
             Get
-                Return MyForms.frmAccount
+                Return Feed.Form(Of frmAccount)()
             End Get
         End Property
         Private Shared ReadOnly Property frmBuySellSettings As frmBuySellSettings
             Get
-                Return MyForms.frmBuySellSettings
+                Return Feed.Form(Of frmBuySellSettings)()
             End Get
         End Property
         Private Shared ReadOnly Property frmPositions As frmPositions
             Get
-                Return MyForms.frmPositions
+                Return Feed.Form(Of frmPositions)()
             End Get
         End Property
         Private Shared ReadOnly Property FastTrade As FastTrade
             Get
-                Return MyForms.FastTrade
+                Return Feed.Form(Of FastTrade)()
             End Get
         End Property
         Private Shared ReadOnly Property frmATStatus As frmATStatus
             Get
-                Return MyForms.frmATStatus
+                Return Feed.Form(Of frmATStatus)()
             End Get
         End Property
         Private Shared ReadOnly Property FastSimTrade As FastSimTrade
             Get
-                Return MyForms.FastSimTrade
+                Return Feed.Form(Of FastSimTrade)()
             End Get
         End Property
         Private Shared ReadOnly Property frmMBox As frmMBox
             Get
-                Return MyForms.frmMBox
+                Return Feed.Form(Of frmMBox)()
             End Get
         End Property
-
-        ''' <summary>A click as the user gives it: the control's own Click event.</summary>
-        Private Shared Sub Press(c As Control)
-            GetType(Control).GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(c, {EventArgs.Empty})
-        End Sub
-
         ''' <summary>The accounts and their cash in the TWS stand-in's market file.</summary>
         Private Shared Function MarketAccounts() As Dictionary(Of String, Double)
             Dim accts As New Dictionary(Of String, Double)
@@ -94,7 +82,7 @@ Namespace IB_Data_Feed.Tests
                      frmBuySellSettings.Close()
                      frmAccount.Close()
                      frmPositions.Display()
-                     Press(frmPositions.picSettingsBuySell)
+                     Feed.Raise(frmPositions.picSettingsBuySell, "OnClick", EventArgs.Empty)
                  End Sub)
             Assert.True(F.Ui(Function() BuySellSettingsVisible), "Positions settings icon")
             F.Ui(Sub()
@@ -123,7 +111,7 @@ Namespace IB_Data_Feed.Tests
                          .optBuyAsk.Checked = True
                          .txtBuyOffset.Text = "0"
                          .txtBuyOffsetPrice.Text = "0"
-                         Press(.butApply)
+                         Feed.Raise(.butApply, "OnClick", EventArgs.Empty)
                      End With
                  End Sub)
             Assert.Equal("20", My.Computer.Registry.GetValue(SettingsPath, "BuyPercent", ""))
@@ -132,7 +120,7 @@ Namespace IB_Data_Feed.Tests
             ' An empty amount: the box shows 0 in the error colour and the setting stays.
             F.Ui(Sub()
                      frmBuySellSettings.txtPercent.Text = ""
-                     Press(frmBuySellSettings.butApply)
+                     Feed.Raise(frmBuySellSettings.butApply, "OnClick", EventArgs.Empty)
                  End Sub)
             Assert.Equal(20, F.Ui(Function() OMS.BuyPercent))
             Assert.Equal("0", F.Ui(Function() frmBuySellSettings.txtPercent.Text))
@@ -172,9 +160,9 @@ Namespace IB_Data_Feed.Tests
             Assert.True(F.WaitFor(priced, 150), "no Fast Trade option panels")
             ' No bid yet: the reason shows.
             F.Ui(Sub()
-                     Press(FastTrade.OpCall1)
+                     Feed.Raise(FastTrade.OpCall1, "OnClick", EventArgs.Empty)
                      OSM.Items(FastTrade.OpCall1.CONID).Bid = 0
-                     Press(FastTrade.butBUY)
+                     Feed.Raise(FastTrade.butBUY, "OnClick", EventArgs.Empty)
                  End Sub)
             Assert.Equal("Buy:No Option Prices at this time.", F.Ui(Function() FastTrade.lblWarning.Text))
             F.Ui(Sub()
@@ -186,8 +174,8 @@ Namespace IB_Data_Feed.Tests
             Dim cash As Double = F.Ui(Function() LastCashAvailable)
             Dim held As Integer = F.Ui(Function() IBPM.dataList.Where(Function(p) p.ConID = FastTrade.OpCall1.CONID).Sum(Function(p) p.pos))
             Dim conId As Integer = F.Ui(Function()
-                                            Press(FastTrade.OpCall1)
-                                            Press(FastTrade.butBUY)
+                                            Feed.Raise(FastTrade.OpCall1, "OnClick", EventArgs.Empty)
+                                            Feed.Raise(FastTrade.butBUY, "OnClick", EventArgs.Empty)
                                             Return FastTradeConID
                                         End Function)
             Assert.True(F.WaitFor(Function() FastTrade.pnlSellDump.Visible AndAlso FastTrade.lblPosition.Text.Contains($"Contracts: {held + 1} Call"), 90), F.Ui(Function() FastTrade.lblWarning.Text))
@@ -211,8 +199,8 @@ Namespace IB_Data_Feed.Tests
                                       OSM.Items(FastSimTrade.OpCall1.CONID).Ask > 0.01, 150), "no SIM Trade option panels")
             Dim orders As Integer = F.Ui(Function() IBOM.AllOrderDetails.Count)
             F.Ui(Sub()
-                     Press(FastSimTrade.OpCall1)
-                     Press(FastSimTrade.butBUY)
+                     Feed.Raise(FastSimTrade.OpCall1, "OnClick", EventArgs.Empty)
+                     Feed.Raise(FastSimTrade.butBUY, "OnClick", EventArgs.Empty)
                  End Sub)
             Assert.True(F.WaitFor(Function() FastSimTrade.lblPosition.Text.Contains("Contracts: 1 Call"), 10), F.Ui(Function() FastSimTrade.lblPosition.Text))
             Assert.Equal(orders, F.Ui(Function() IBOM.AllOrderDetails.Count))

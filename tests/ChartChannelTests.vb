@@ -13,10 +13,6 @@ Namespace IB_Data_Feed.Tests
             Me.F = f
         End Sub
 
-        ''' <summary>Raises a control's event through its protected On... method, as a click or key would.</summary>
-        Private Shared Sub Raise(c As Control, Name As String, e As EventArgs)
-            c.GetType.GetMethod(Name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(c, {e})
-        End Sub
         Private Function RequestIDs(Code As String) As String
             Return F.Ui(Function() CType(HM.Stocks(Code), Stock).ReqID & " " & CType(BM.Items(Code), RTB).ReqID & " " & CType(TM.Items(Code), OneTick).ReqID)
         End Function
@@ -80,7 +76,7 @@ Namespace IB_Data_Feed.Tests
             F.Command(CommandCodes.ShowData)
             Dim Row As Integer = F.Ui(Function() HM.SlotForCode("AAPL")) - 1
             Assert.True(F.WaitFor(Function() CStr(Feed.Form(Of frmShowData)().grd.Rows(Row).Cells(0).Value) = "AAPL", 15))
-            Dim Click = Sub(b As MouseButtons) Raise(Feed.Form(Of frmShowData)().grd, "OnCellMouseDown", New DataGridViewCellMouseEventArgs(0, Row, 1, 1, New MouseEventArgs(b, 1, 1, 1, 0)))
+            Dim Click = Sub(b As MouseButtons) Feed.Raise(Feed.Form(Of frmShowData)().grd, "OnCellMouseDown", New DataGridViewCellMouseEventArgs(0, Row, 1, 1, New MouseEventArgs(b, 1, 1, 1, 0)))
             Dim Counter As Byte = F.Ui(Function() AppSharedMemory.SMHP.GetByte(AppCommon.HMLStockCode + 5))
             F.Ui(Sub()
                      RM.HasNewCurrentStock = True
@@ -190,16 +186,16 @@ Namespace IB_Data_Feed.Tests
         <Fact>
         Public Sub KeystrokesGoToChart()
             Dim Index = Function() AppSharedMemory.SMHP.GetByte(AppCommon.HMLKeyboardIndex)
-            F.Ui(Sub() Raise(F.Main, "OnKeyUp", New KeyEventArgs(Keys.F5 Or Keys.Control)))
+            F.Ui(Sub() Feed.Raise(F.Main, "OnKeyUp", New KeyEventArgs(Keys.F5 Or Keys.Control)))
             Dim Slot As Short = CShort(AppCommon.HMLKeyboardIndex + 1 + F.Ui(Index) * 3)
             Assert.Equal(CShort(Keys.F5), F.Ui(Function() AppSharedMemory.SMHP.GetInt16(Slot)))
             Assert.Equal(2, F.Ui(Function() AppSharedMemory.SMHP.GetByte(Slot + 2)))
             Assert.Equal("frmMain", F.Ui(Function() AppSharedMemory.SMHP.GetString(981856, 20)).Trim)
             Dim Last As Byte = F.Ui(Index)
             F.Ui(Sub()
-                     Raise(F.Main, "OnKeyUp", New KeyEventArgs(Keys.A))
+                     Feed.Raise(F.Main, "OnKeyUp", New KeyEventArgs(Keys.A))
                      F.Main.Location = New Point(40, 30)
-                     Raise(F.Main, "OnKeyUp", New KeyEventArgs(Keys.Z Or Keys.Alt))
+                     Feed.Raise(F.Main, "OnKeyUp", New KeyEventArgs(Keys.Z Or Keys.Alt))
                  End Sub)
             Assert.Equal(Last, F.Ui(Index))
             Assert.Equal(Point.Empty, F.Ui(Function() F.Main.Location))

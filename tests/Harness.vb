@@ -138,6 +138,10 @@ Namespace IB_Data_Feed.Tests
             Dim forms As Object = GetType(frmMain).Assembly.GetType("My.MyProject").GetProperty("Forms", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).GetValue(Nothing)
             Return CType(forms.GetType.GetProperty(GetType(T).Name).GetValue(forms), T)
         End Function
+        ''' <summary>Raises a control's event through its protected On... method, as a click or key would.</summary>
+        Friend Shared Sub Raise(c As Control, Name As String, e As EventArgs)
+            c.GetType.GetMethod(Name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(c, {e})
+        End Sub
         Friend Function WaitFor(Condition As Func(Of Boolean), Seconds As Double) As Boolean
             Return WaitUntil(Function() Ui(Condition), Seconds)
         End Function

@@ -55,7 +55,7 @@ Namespace IB_Data_Feed.Tests
             For Each b As Integer In {1, 0}
                 F.Ui(Sub()
                          Feed.Form(Of frmOptionTabs)().tgTabs.SelectedIndex = b
-                         GetType(Control).GetMethod("OnMouseClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Feed.Form(Of frmOptionTabs)().tgTabs, {New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0)})
+                         Feed.Raise(Feed.Form(Of frmOptionTabs)().tgTabs, "OnMouseClick", New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0))
                      End Sub)
                 Assert.True(F.WaitFor(Function() Shown().Count > 0 AndAlso Shown().All(Function(c) Codes(b).Contains(c)), 10), "tab " & b)
                 Assert.True(F.WaitFor(Function() Quoted(AppCommon.TabsOFID, "SPY"), 120), "no tab quote")
