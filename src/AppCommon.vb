@@ -1246,8 +1246,8 @@ Friend Module AppCommon
                     PositionsRequested = True
                     IBTWS.reqPositions()
                     LastPositionUpdateRequest = MarketSeconds
+                    PositionsNeedUpdate = False
                 End If
-                PositionsNeedUpdate = False
             ElseIf PositionsNeedMoreUpdate Then
                 If PositionsVisible Then frmPositions.UpdatePendCancel()
 
