@@ -56,6 +56,23 @@ static void shm_name(const char *name, char *out, size_t len)
     out[j] = 0;
 }
 
+/* flock cannot turn a shared lock into an exclusive one, or back, without a moment of no lock, in
+   which another process's "no other holder" test would wrongly pass. Every such test and change runs
+   under this one guard lock. */
+static int guard(void)
+{
+    int g = shm_open("/kernel32_guard", O_RDWR | O_CREAT, 0600);
+    if (g >= 0)
+        flock(g, LOCK_EX);
+    return g;
+}
+
+static void unguard(int g)
+{
+    if (g >= 0)
+        close(g);
+}
+
 /* Mono looks up CreateFileMapping, then CreateFileMappingA for CharSet.Auto/Ansi on Linux, and
    passes the name as a UTF-8 char*. */
 void *CreateFileMappingA(intptr_t hFile, void *lpAttributes, uint32_t flProtect,
@@ -63,6 +80,7 @@ void *CreateFileMappingA(intptr_t hFile, void *lpAttributes, uint32_t flProtect,
 {
     mapping *m;
     struct stat st;
+    int g;
     off_t size = ((off_t)dwMaximumSizeHigh << 32) | dwMaximumSizeLow;
 
     (void)lpAttributes;
@@ -73,9 +91,11 @@ void *CreateFileMappingA(intptr_t hFile, void *lpAttributes, uint32_t flProtect,
     if (m == NULL)
         return fail(ENOMEM);
     shm_name(lpName, m->name, sizeof(m->name));
+    g = guard();
     m->fd = shm_open(m->name, O_RDWR | O_CREAT, 0600);
     if (m->fd < 0) {
         int e = errno;
+        unguard(g);
         free(m);
         return fail(e);
     }
@@ -85,6 +105,7 @@ void *CreateFileMappingA(intptr_t hFile, void *lpAttributes, uint32_t flProtect,
     flock(m->fd, LOCK_SH);
     if (fstat(m->fd, &st) == 0 && st.st_size < size)
         ftruncate(m->fd, size);
+    unguard(g);
     return m;
 }
 
@@ -151,13 +172,17 @@ int UnmapViewOfFile(void *lpBaseAddress)
 /* Only mapping handles come here. The last holder removes the name, as Windows drops the object. */
 int CloseHandle(mapping *hObject)
 {
+    int g;
+
     if (hObject == NULL || (intptr_t)hObject == -1) {
         errno = ERROR_INVALID_HANDLE;
         return 0;
     }
+    g = guard();
     if (flock(hObject->fd, LOCK_EX | LOCK_NB) == 0)
         shm_unlink(hObject->name);
     close(hObject->fd);
+    unguard(g);
     free(hObject);
     return 1;
 }
