@@ -47,6 +47,21 @@ Namespace IB_Data_Feed.Tests
             Return Process.Start(si)
         End Function
 
+        ''' <summary>
+        ''' Waits until a started server listens on the port (a loaded machine may take seconds).
+        ''' </summary>
+        Friend Function Listening(Port As Integer) As Boolean
+            Return WaitUntil(Function()
+                                 Try
+                                     Using c As New TcpClient("127.0.0.1", Port)
+                                     End Using
+                                     Return True
+                                 Catch
+                                     Return False
+                                 End Try
+                             End Function, 20)
+        End Function
+
         Friend Sub SetIBRegistry(Name As String, Value As String)
             My.Computer.Registry.SetValue(AppCommon.RegPathApproot & "IB", Name, Value)
         End Sub
@@ -93,7 +108,7 @@ Namespace IB_Data_Feed.Tests
             Port = FreePort()
             Tws = StartProgram("TwsStandIn.exe", Port.ToString & " market.txt", "")
             Tws.BeginOutputReadLine()
-            Thread.Sleep(1500)
+            Assert.True(Listening(Port), "the TWS stand-in did not start")
             SetIBRegistry("Socket", Port.ToString)
             For Each w As String In {"OpenFastTrade", "OpenFastSimTrade", "OpenQuad", "OpenOList", "OpenOTabs", "OpenAccount", "OpenOrders", "OpenPositions", "OpenAudio", "OpenAsk"}
                 SetIBRegistry(w, "False")

@@ -33,6 +33,7 @@ Namespace IB_Data_Feed.Tests
         Friend Sub StartTws()
             Tws = StartProgram("TwsStandIn.exe", Port.ToString & " market.txt", "")
             Tws.BeginOutputReadLine()
+            Assert.True(Listening(Port), "the TWS stand-in did not start")
             TwsStarted = Now
         End Sub
 
@@ -102,7 +103,7 @@ Namespace IB_Data_Feed.Tests
             Registry.CurrentUser.OpenSubKey(AppCommon.HKCUSubRoot & "DayTrade\HLAlerts").Flush()
             Try
                 Using r As New ProgramRun("", True, "OpenAsk")
-                    Assert.True(r.WaitStatus(Function(s) s("status") = "3", 30), "not connected")
+                    Assert.True(r.WaitStatus(Function(s) s("status") = "3", 45), "not connected")
                     r.Command("ShowFocusAudioLog")
                     r.Command("EndApp")
                     Assert.True(r.Feed.WaitForExit(15000), "EndApp did not end the program")
@@ -139,7 +140,7 @@ Namespace IB_Data_Feed.Tests
         <Fact>
         Public Sub TestButtonRunsTheMarketClock()
             Using r As New ProgramRun("-test-", True)
-                Assert.True(r.WaitStatus(Function(s) s("status") = "3" AndAlso s("open") <> "0", 30), "not connected")
+                Assert.True(r.WaitStatus(Function(s) s("status") = "3" AndAlso s("open") <> "0", 45), "not connected")
                 ' The designer puts the button beyond the window's right edge: widen the window, then click it.
                 Dim x As Process = Process.Start(New ProcessStartInfo("xdotool", "search --sync --name ""^IB Data Feed for TG$"" windowsize %1 600 120 sleep 1 mousemove --window %1 525 72 click 1") With {.UseShellExecute = False})
                 Assert.True(x.WaitForExit(15000) AndAlso x.ExitCode = 0, "no window to click")
