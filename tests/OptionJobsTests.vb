@@ -130,9 +130,15 @@ Namespace IB_Data_Feed.Tests
             F.Command(CommandCodes.ShowFocusFastSimTrade)
             Assert.True(F.WaitFor(Function() Feed.Form(Of FastSimTrade)().Visible, 10))
             Dim Before As Single = F.Ui(Function() Feed.Form(Of FastSimTrade)().OpCall1.lblLast.Font.Size)
-            F.Ui(Sub() Feed.Form(Of FastSimTrade)().Size = New Size(Feed.Form(Of FastSimTrade)().Width * 2, Feed.Form(Of FastSimTrade)().Height * 2))
-            Assert.True(F.WaitFor(Function() Feed.Form(Of FastSimTrade)().OpCall1.lblLast.Font.Size > Before * 1.5 AndAlso Feed.Form(Of FastSimTrade)().OPPut2.lblLast.Font.Size > Before * 1.5, 5), "panels kept their size")
-            F.Ui(Sub() Feed.Form(Of FastSimTrade)().Close())
+            Dim Was As Size = F.Ui(Function() Feed.Form(Of FastSimTrade)().Size)
+            Try
+                F.Ui(Sub() Feed.Form(Of FastSimTrade)().Size = New Size(Was.Width * 2, Was.Height * 2))
+                Assert.True(F.WaitFor(Function() Feed.Form(Of FastSimTrade)().OpCall1.lblLast.Font.Size > Before * 1.5 AndAlso Feed.Form(Of FastSimTrade)().OPPut2.lblLast.Font.Size > Before * 1.5, 5), "panels kept their size")
+            Finally
+                ' The window stores its size when it closes: the next run starts from the same one.
+                F.Ui(Sub() Feed.Form(Of FastSimTrade)().Size = Was)
+                F.Ui(Sub() Feed.Form(Of FastSimTrade)().Close())
+            End Try
         End Sub
     End Class
 End Namespace
