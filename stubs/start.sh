@@ -10,8 +10,14 @@ port=${PORT:-7496}
 tws=$!
 sleep 1
 cd "$top/src/bin/Debug/net48"
-if [ -n "${DISPLAY:-}" ]; then mono IB_Data_Feed.exe & else xvfb-run -a mono IB_Data_Feed.exe & fi
-feed=$!
+# Under Mono a start now and then fails to open the display right after the single-instance check
+# and ends at once: it is made again.
+for try in 1 2 3; do
+  if [ -n "${DISPLAY:-}" ]; then mono IB_Data_Feed.exe & else xvfb-run -a mono IB_Data_Feed.exe & fi
+  feed=$!
+  sleep 5
+  kill -0 $feed 2>/dev/null && break
+done
 cd "$top/stubs/ChartStandIn/bin/Debug/net48"
 mono ChartStandIn.exe "$@"
 echo "chart stand-in ended; the feed ends itself about 20 s later"

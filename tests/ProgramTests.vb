@@ -26,8 +26,13 @@ Namespace IB_Data_Feed.Tests
             ' Mono writes registry changes to disk about 3 s later; the program must read them now.
             Registry.CurrentUser.OpenSubKey(AppCommon.HKCUSubRoot & "IB").Flush()
             If WithTws Then StartTws()
-            Feed = StartProgram("IB_Data_Feed.exe", Args, Session)
-            Feed.BeginOutputReadLine()
+            ' Under Mono a start now and then fails to open the display right after the single-instance
+            ' check and ends at once: such a start is made again, as a user would.
+            For i As Integer = 1 To 3
+                Feed = StartProgram("IB_Data_Feed.exe", Args, Session)
+                Feed.BeginOutputReadLine()
+                If Not Feed.WaitForExit(5000) Then Exit For
+            Next
             Chart = StartProgram("ChartStandIn.exe", "", Session)
         End Sub
         Friend Sub StartTws()
