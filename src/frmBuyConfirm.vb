@@ -833,7 +833,7 @@ Friend Class frmBuyConfirm
 
     Private Function OrderIsValid() As Boolean
         On Error Resume Next
-        MyOrder.Price = CSng(txtPrice.Text)
+        MyOrder.Price = CSng(Val(txtPrice.Text))
         ' A zero price is only rejected for a limit order when a bid exists. Without a bid the
         ' order passes with whatever price was typed.
         If MyOrder.Price < 0.01 And MarketOrder = False And MyOrder.OPrice.Bid > 0.01 Then
@@ -842,7 +842,7 @@ Friend Class frmBuyConfirm
             Return False
         End If
 
-        MyOrder.Contracts = CInt(txtContracts.Text)
+        MyOrder.Contracts = CInt(Val(txtContracts.Text))
         ' Counts below 1, including a blank box, block the send.
         If MyOrder.Contracts < 1 Then
             PostWarning("Missing #contracts")

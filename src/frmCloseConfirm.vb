@@ -1242,7 +1242,7 @@ Friend Class frmCloseConfirm
         On Error Resume Next
 
         If Not vblnDump Then
-            MyOrder.Price = txtPrice.Text
+            MyOrder.Price = Val(txtPrice.Text)
             ' A price below 0.01 is allowed only for a market order on that side.
             If MyOrder.Price < 0.01F And Not MarketOrder Then
                 PostWarning("Price not set.")
@@ -1251,7 +1251,7 @@ Friend Class frmCloseConfirm
                 Exit Function
             End If
         Else
-            MyOrder.Price = txtPriceDump.Text
+            MyOrder.Price = Val(txtPriceDump.Text)
             If MyOrder.Price < 0.01F And Not MarketOrderDump Then
                 PostWarning("Price not set.")
                 txtPriceDump.Focus()
@@ -1260,7 +1260,7 @@ Friend Class frmCloseConfirm
             End If
         End If
 
-        MyOrder.Contracts = txtContracts.Text
+        MyOrder.Contracts = Val(txtContracts.Text)
         ' Zero or negative contracts are rejected. This check still runs in ALL mode, where
         ' txtContracts is hidden.
         If MyOrder.Contracts < 1 Then

@@ -131,8 +131,8 @@ Public Class frmOptionTabs
             Else
                 ' On the first visit to a symbol, start on the block for OptionRolloverDays. An
                 ' incomplete list is used only when that day count is below its highest expiry,
-                ' and a negative block becomes 0. SPX always starts on the first tab.
-                LastStockTab.Add(mstrCode, 0)
+                ' and a negative block becomes 0. SPX always starts on the first tab. The block is
+                ' remembered once a list exists.
                 mLastTab = 0
                 If OLSmall IsNot Nothing Then
                     If mstrCode <> "SPX" Then
@@ -145,6 +145,7 @@ Public Class frmOptionTabs
                             If mLastTab < 0 Then mLastTab = 0
                         End With
                     End If
+                    LastStockTab.Add(mstrCode, mLastTab)
                 End If
             End If
             PaintList()

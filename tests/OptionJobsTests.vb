@@ -6,6 +6,7 @@ Namespace IB_Data_Feed.Tests
     <Collection("2 Feed")>
     Public Class OptionJobsTests
         Private ReadOnly F As Feed
+        Private Const SnapKey As String = "HKEY_CURRENT_USER\Software\ZalroRa\IBSnapSlots"
         Public Sub New(f As Feed)
             Me.F = f
         End Sub
@@ -44,22 +45,36 @@ Namespace IB_Data_Feed.Tests
                  End Sub)
         End Sub
 
-        ''' <summary>Job 45 (issue 12): one tab per expiry, a tab click shows that expiry's strikes, tab text follows dark mode.</summary>
+        ''' <summary>Job 45 (issues 12, 17): one tab per expiry, opening on the rollover block; a clicked tab shows that expiry's strikes and is kept across a stock change; tab text follows dark mode.</summary>
         <Fact>
         Public Sub OptionTabsShowOneTabPerExpiry()
             Dim L As OptionList = SpyChain()
-            F.Command(CommandCodes.ShowFocusOptionTabs)
-            Assert.True(F.WaitFor(Function() Feed.Form(Of frmOptionTabs)().tgTabs.TabCount = L.MaxBlocks AndAlso L.MaxBlocks >= 2 AndAlso L.Calls(1).Count > 0, 60), "tabs")
-            Dim Codes = Function(b As Integer) L.Calls(b).Cast(Of OptionInfo).Select(Function(o) o.OptCode).ToList
-            Dim Shown = Function() Feed.Form(Of frmOptionTabs)().grd.Rows.Cast(Of DataGridViewRow).Where(Function(r) r.Visible AndAlso r.Cells(0).Value IsNot Nothing).Select(Function(r) CStr(r.Cells(0).Value)).ToList
-            For Each b As Integer In {1, 0}
+            Assert.True(F.WaitFor(Function() L.MaxBlocks >= 2 AndAlso L.Calls(1).Count > 0, 60), "one expiry")
+            Registry.SetValue(SnapKey, "Rollover", "1")
+            F.Ui(Sub() AppCommon.OSM.GetRolloverSettings())
+            Try
+                F.Command(CommandCodes.ShowFocusOptionTabs)
+                Assert.True(F.WaitFor(Function() Feed.Form(Of frmOptionTabs)().tgTabs.TabCount = L.MaxBlocks, 60), "tabs")
+                Dim Codes = Function(b As Integer) L.Calls(b).Cast(Of OptionInfo).Select(Function(o) o.OptCode).ToList
+                Dim Shown = Function() Feed.Form(Of frmOptionTabs)().grd.Rows.Cast(Of DataGridViewRow).Where(Function(r) r.Visible AndAlso r.Cells(0).Value IsNot Nothing).Select(Function(r) CStr(r.Cells(0).Value)).ToList
+                Dim OnTab = Function(b As Integer) F.WaitFor(Function() Feed.Form(Of frmOptionTabs)().tgTabs.SelectedIndex = b AndAlso Shown().Count > 0 AndAlso Shown().All(Function(c) Codes(b).Contains(c)), 10)
+                Assert.True(OnTab(1), "not on the rollover tab")
+                F.Ui(Sub() Feed.Form(Of frmOptionTabs)().ChangedOptionSummary("SPY"))
+                Assert.True(OnTab(1), "a repaint left the rollover tab")
+                Assert.True(F.WaitFor(Function() Quoted(AppCommon.TabsOFID, "SPY"), 120), "no tab quote")
                 F.Ui(Sub()
-                         Feed.Form(Of frmOptionTabs)().tgTabs.SelectedIndex = b
+                         Feed.Form(Of frmOptionTabs)().tgTabs.SelectedIndex = 0
                          Feed.Raise(Feed.Form(Of frmOptionTabs)().tgTabs, "OnMouseClick", New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0))
                      End Sub)
-                Assert.True(F.WaitFor(Function() Shown().Count > 0 AndAlso Shown().All(Function(c) Codes(b).Contains(c)), 10), "tab " & b)
-                Assert.True(F.WaitFor(Function() Quoted(AppCommon.TabsOFID, "SPY"), 120), "no tab quote")
-            Next
+                Assert.True(OnTab(0), "tab 0")
+                F.CurrentStock("AAPL")
+                Assert.True(F.WaitFor(Function() Feed.Form(Of frmOptionTabs)().lblStockPrice.Text = "AAPL", 10), "AAPL")
+                F.CurrentStock("SPY")
+                Assert.True(OnTab(0), "the clicked tab was not kept")
+            Finally
+                Registry.CurrentUser.OpenSubKey("Software\ZalroRa\IBSnapSlots", True).DeleteValue("Rollover")
+                F.Ui(Sub() AppCommon.OSM.GetRolloverSettings())
+            End Try
             F.Command(CommandCodes.DarkMode)
             Assert.Equal(Color.AntiqueWhite, F.Ui(Function() Feed.Form(Of frmOptionTabs)().tgTabs.DisplayStyleProvider.TextColor))
             F.Command(CommandCodes.LightMode)
@@ -111,10 +126,9 @@ Namespace IB_Data_Feed.Tests
         ''' <summary>Job 30: rollover, quad flash and bid/ask markers are read from the registry.</summary>
         <Fact>
         Public Sub OptionDisplaySettingsAreRead()
-            Const Key As String = "HKEY_CURRENT_USER\Software\ZalroRa\IBSnapSlots"
-            Registry.SetValue(Key, "Rollover", "5")
-            Registry.SetValue(Key, "QuadFlash", "N")
-            Registry.SetValue(Key, "BAMarkers", "Y")
+            Registry.SetValue(SnapKey, "Rollover", "5")
+            Registry.SetValue(SnapKey, "QuadFlash", "N")
+            Registry.SetValue(SnapKey, "BAMarkers", "Y")
             F.Ui(Sub() AppCommon.OSM.GetRolloverSettings())
             Assert.Equal(Tuple.Create(1, False, True), F.Ui(Function() Tuple.Create(AppCommon.OptionRolloverDays, AppCommon.OptionQuadFlash, AppCommon.OptionBidAskMarkers)))
             For Each v As String In {"Rollover", "QuadFlash", "BAMarkers"}

@@ -34,8 +34,8 @@ Namespace IB_Data_Feed.Tests
             F.Ui(Sub() OMS = New OrderSettings)
         End Sub
 
-        ''' <summary>Sends a buy from the Buy confirm at its filled-in price, or at Price when given.</summary>
-        Private Function SendBuy(o As OptionInfo, Optional Price As String = "") As frmBuyConfirm
+        ''' <summary>Sends a buy from the Buy confirm at its filled-in price and count, or at Price and Contracts when given.</summary>
+        Private Function SendBuy(o As OptionInfo, Optional Price As String = "", Optional Contracts As String = Nothing) As frmBuyConfirm
             Dim b As frmBuyConfirm = F.Ui(Function() OSM.StartBuyConfirm(o.OptCode, "SPY", False, True, True, ""))
             ' Option quotes start about 45 s after the program; the form tries its prices for 2 s only.
             Assert.True(F.WaitFor(Function() b.OPrice.Ask > 0.01, 120), "no option quote")
@@ -43,6 +43,7 @@ Namespace IB_Data_Feed.Tests
             Assert.True(F.WaitFor(Function() Val(b.txtPrice.Text) > 0, 10), "no price in the Buy confirm")
             F.Ui(Sub()
                      If Price <> "" Then b.txtPrice.Text = Price
+                     If Contracts IsNot Nothing Then b.txtContracts.Text = Contracts
                      b.cmdSend.PerformClick()
                  End Sub)
             Return b
@@ -68,13 +69,17 @@ Namespace IB_Data_Feed.Tests
             Return F.Ui(Function() AppSharedMemory.SMHP.GetString(980005, AppSharedMemory.SMHP.GetByte(980004)))
         End Function
 
-        ''' <summary>Jobs 39, 36, 47, 37: an order sent from a Buy confirm comes back in Open Orders and, filled, in Positions.</summary>
+        ''' <summary>Jobs 39, 36, 47, 37: a blank contracts box blocks the send; an order sent from a Buy confirm comes back in Open Orders and, filled, in Positions.</summary>
         <Fact>
         Public Sub BuyConfirmOrderComesBackInOpenOrdersAndPositions()
             Dim o As OptionInfo = SpyOption(True)
             Transmitting()
             Try
                 F.Ui(Sub() Feed.Form(Of frmOpenOrders).Display())
+                Dim blank As frmBuyConfirm = SendBuy(o, Contracts:="")
+                Assert.Equal("Missing #contracts", F.Ui(Function() blank.lblWarning.Text))
+                Assert.True(F.Ui(Function() blank.Visible), "a blank contracts box was sent")
+                F.Ui(Sub() blank.Close())
                 Dim b As frmBuyConfirm = SendBuy(o)
                 Assert.Equal("Order SPY " & o.StrikeString & " CALL", F.Ui(Function() b.Text))
                 Assert.True(F.WaitFor(Function() OrderOf(o, "BUY")?.status = "Filled", 60), "the buy did not fill")
@@ -157,7 +162,7 @@ Namespace IB_Data_Feed.Tests
             End Try
         End Sub
 
-        ''' <summary>Job 40: the Close confirm shows the contracts held and Dump sells them at the bid; nothing held warns.</summary>
+        ''' <summary>Job 40: the Close confirm shows the contracts held, a blank count blocks Dump, and Dump sells them at the bid; nothing held warns.</summary>
         <Fact>
         Public Sub CloseConfirmDumpSellsTheHeldContracts()
             Dim o As OptionInfo = SpyOption(False)
@@ -169,7 +174,16 @@ Namespace IB_Data_Feed.Tests
                 F.Ui(Sub() c.FillPrices(True))
                 Assert.Equal(F.Ui(Function() CStr(IBPM.ContractsHeld(o.ConId, ""))), F.Ui(Function() c.txtContracts.Text))
                 Assert.True(F.WaitFor(Function() Val(c.txtPriceDump.Text) > 0, 10), "no dump price")
-                F.Ui(Sub() c.cmdDump.PerformClick())
+                Dim held As String = F.Ui(Function() c.txtContracts.Text)
+                F.Ui(Sub()
+                         c.txtContracts.Text = ""
+                         c.cmdDump.PerformClick()
+                     End Sub)
+                Assert.Equal("Missing #contracts", F.Ui(Function() c.lblWarning.Text))
+                F.Ui(Sub()
+                         c.txtContracts.Text = held
+                         c.cmdDump.PerformClick()
+                     End Sub)
                 Assert.True(F.WaitFor(Function() IBPM.ContractsHeld(o.ConId, "") = 0, 60), "the position was not closed")
                 Dim z As frmCloseConfirm = F.Ui(Function() OSM.StartCloseConfirm(o.OptCode, "SPY", False, True, True, False, ""))
                 Assert.True(F.WaitFor(Function() z.lblWarning.Text = "Zero Contracts held.", 10), "no zero-contracts warning")
