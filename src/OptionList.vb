@@ -241,8 +241,8 @@ Friend Class OptionList
     End Function
 
     ''' <summary>
-    ''' Rebuilds the block lists and marks Completed once the requested expiries reach past the
-    ''' rollover window. Open screens are told only when bNotify is set and this is the current
+    ''' Rebuilds the block lists and marks Completed once the requested expiries reach the
+    ''' rollover day. Open screens are told only when bNotify is set and this is the current
     ''' stock.
     ''' </summary>
     Friend Sub SummarizeList(bNotify As Boolean)
@@ -253,7 +253,7 @@ Friend Class OptionList
 
         SummarizeIntoBlocks()
 
-        If HighestExpiryDays > AppCommon.OptionRolloverDays Then Completed = True
+        If HighestExpiryDays >= AppCommon.OptionRolloverDays Then Completed = True
 
         If AppCommon.CurrentStockCode = StockCode Then
             If bNotify Then

@@ -58,9 +58,11 @@ Namespace IB_Data_Feed.Tests
                 Dim Codes = Function(b As Integer) L.Calls(b).Cast(Of OptionInfo).Select(Function(o) o.OptCode).ToList
                 Dim Shown = Function() Feed.Form(Of frmOptionTabs)().grd.Rows.Cast(Of DataGridViewRow).Where(Function(r) r.Visible AndAlso r.Cells(0).Value IsNot Nothing).Select(Function(r) CStr(r.Cells(0).Value)).ToList
                 Dim OnTab = Function(b As Integer) F.WaitFor(Function() Feed.Form(Of frmOptionTabs)().tgTabs.SelectedIndex = b AndAlso Shown().Count > 0 AndAlso Shown().All(Function(c) Codes(b).Contains(c)), 10)
-                Assert.True(OnTab(1), "not on the rollover tab")
+                ' Rolling over skips an expiry of today (none on a weekend).
+                Dim Roll As Integer = If(F.Ui(Function() L.ExpiryBlocks(0).Date) = Today, 1, 0)
+                Assert.True(OnTab(Roll), "not on the rollover tab")
                 F.Ui(Sub() Feed.Form(Of frmOptionTabs)().ChangedOptionSummary("SPY"))
-                Assert.True(OnTab(1), "a repaint left the rollover tab")
+                Assert.True(OnTab(Roll), "a repaint left the rollover tab")
                 Assert.True(F.WaitFor(Function() Quoted(AppCommon.TabsOFID, "SPY"), 120), "no tab quote")
                 F.Ui(Sub()
                          Feed.Form(Of frmOptionTabs)().tgTabs.SelectedIndex = 0
@@ -123,7 +125,8 @@ Namespace IB_Data_Feed.Tests
             F.Ui(Sub() AppSharedMemory.SMIBI.WriteByte(0, 14))
         End Sub
 
-        ''' <summary>Job 30: rollover, quad flash and bid/ask markers are read from the registry.</summary>
+        ''' <summary>Job 30: rollover, quad flash and bid/ask markers are read from the registry; with rollover on, a list
+        ''' whose expiries are today and tomorrow is complete and rolls to tomorrow's block (issue 17).</summary>
         <Fact>
         Public Sub OptionDisplaySettingsAreRead()
             Registry.SetValue(SnapKey, "Rollover", "5")
@@ -131,6 +134,13 @@ Namespace IB_Data_Feed.Tests
             Registry.SetValue(SnapKey, "BAMarkers", "Y")
             F.Ui(Sub() AppCommon.OSM.GetRolloverSettings())
             Assert.Equal(Tuple.Create(1, False, True), F.Ui(Function() Tuple.Create(AppCommon.OptionRolloverDays, AppCommon.OptionQuadFlash, AppCommon.OptionBidAskMarkers)))
+            Dim Rolled As String = F.Ui(Function()
+                                            Dim L As New OptionList With {.StockCode = "ROLL", .MaxBlocks = 2}
+                                            L.GotExpiry(New HashSet(Of String) From {Today.ToString("yyyyMMdd"), Today.AddDays(1).ToString("yyyyMMdd")})
+                                            L.SummarizeList(False)
+                                            Return L.Completed & " " & L.DetermineBlockNumber(AppCommon.OptionRolloverDays)
+                                        End Function)
+            Assert.Equal("True 1", Rolled)
             For Each v As String In {"Rollover", "QuadFlash", "BAMarkers"}
                 Registry.CurrentUser.OpenSubKey("Software\ZalroRa\IBSnapSlots", True).DeleteValue(v)
             Next
