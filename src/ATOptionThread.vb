@@ -154,6 +154,14 @@ Public Class ATOptionThread
                     End If
                 Next
 
+                If V45Count > 0 Then
+                    V45IV = V45IV / V45Count
+                End If
+
+                If V65Count > 0 Then
+                    V65IV = V65IV / V65Count
+                End If
+
                 StatsLog.Add(CStr(AppCommon.MarketMinutes) _
                              + vbTab + CStr(V45VolumeSum) _
                              + vbTab + CStr(V65VolumeSum) _
