@@ -3,6 +3,7 @@ Friend Class CountDownTimer
     Friend TimeLeft As Integer
     Friend StockCode As String
     Private WasNormalBack As Boolean = True
+    Private NormalBack As Color = Color.Empty
 
     ''' <summary>
     ''' Duration should be a multiple of 10 seconds: the 10-second timer must land exactly on 30, or
@@ -11,6 +12,9 @@ Friend Class CountDownTimer
     Friend Sub Display(ByVal Code As String, Optional ByVal Duraction As Integer = 120)
         tmr10Sec.Enabled = True
         tmrSec.Enabled = False
+        If NormalBack.IsEmpty Then NormalBack = Me.BackColor
+        Me.BackColor = NormalBack
+        WasNormalBack = True
         TimeLeft = Duraction
         StockCode = Code
         lblCode.Text = StockCode
@@ -32,12 +36,22 @@ Friend Class CountDownTimer
         Me.Hide()
         tmr10Sec.Enabled = False
         tmrSec.Enabled = False
+        TrayIcon.Visible = False
     End Sub
 
     Private Sub UpdateNotice()
         On Error Resume Next
-        ' While the timer display is off, nothing here runs, including the close at -10.
-        If Not OMS.ShowTimer Or ShuttingDown Then Exit Sub
+        ' While the timer display is off, only the handover at 30 and the close at -10 run.
+        If ShuttingDown Then Exit Sub
+        If Not OMS.ShowTimer Then
+            If TimeLeft = 30 Then
+                tmrSec.Enabled = True
+                tmr10Sec.Enabled = False
+            ElseIf TimeLeft <= -10 Then
+                UnloadMe()
+            End If
+            Exit Sub
+        End If
         lblTime.Text = Fix(TimeLeft / 60) & ":" & Format$(TimeLeft Mod 60, "00")
         Select Case TimeLeft
             Case 60
@@ -111,7 +125,7 @@ Friend Class CountDownTimer
     Private Sub tmrSec_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tmrSec.Tick
         On Error Resume Next
         TimeLeft -= 1
-        lblTime.Text = Fix(TimeLeft / 60) & ":" & Format$(TimeLeft Mod 60, "00")
+        lblTime.Text = IIf(TimeLeft < 0, "-", "") & Fix(Math.Abs(TimeLeft) / 60) & ":" & Format$(Math.Abs(TimeLeft) Mod 60, "00")
         If WasNormalBack Then
             Me.BackColor = GridBackRed
         Else
