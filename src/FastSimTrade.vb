@@ -1360,9 +1360,11 @@ Public Class FastSimTrade
         OPPut1.HasCon(0)
         sngLastPutPrices(1) = 0
         OPPut2.HasCon(0)
-        BuyCost = 0
-        BuyCostOption = 0
-        BuyFilled = 0
+        If mintGenState < GeneralStates.BuyWaitState Then
+            BuyCost = 0
+            BuyCostOption = 0
+            BuyFilled = 0
+        End If
     End Sub
 
 
@@ -1460,7 +1462,7 @@ Public Class FastSimTrade
         OptCode = ""
         rTM = Nothing
         rBM = Nothing
-        My.Computer.Registry.CurrentUser.CreateSubKey(RegPath.Substring("HKEY_CURRENT_USER\".Length))
+        My.Computer.Registry.CurrentUser.CreateSubKey(RegPath.Substring("HKEY_CURRENT_USER\".Length)).Close()
         ActiveCalls = Nothing
         ActivePuts = Nothing
         Dim vstrPressed As String
@@ -1886,7 +1888,7 @@ Public Class FastSimTrade
         mintErrorCounter -= 1
         Select Case mintErrorCounter
             Case 0
-                tmrErrorMsg.Enabled = False
+                tmrErrorMsg.Enabled = (mintWarningCount > 0)
                 lblSellError.Visible = False
             Case 2
                 lblSellError.BackColor = SimBackColor
