@@ -322,7 +322,7 @@ Public Class FastTrade
 
         If lblPosition.Text.Length > 0 Then
             Using g As Graphics = lblPosition.CreateGraphics
-                Dim s As SizeF = g.MeasureString(Text, lblPosition.Font, lblPosition.Width)
+                Dim s As SizeF = g.MeasureString(vstrMessaage, lblPosition.Font, lblPosition.Width)
                 If vstrMessaage.Contains(vbCrLf) Then
                     lblPosition.Height = (Math.Ceiling(s.Height)) * 2.0R
                 Else
@@ -511,6 +511,8 @@ Public Class FastTrade
         BuyOrderError = IBOM.PlaceBuyNowOrder(BuyOptCode, mstrCode, "", BuyOptInfo)
         If Len(BuyOrderError) > 0 Then
             PostWarning("Buy:" & BuyOrderError, 16)
+            mintGenState = GeneralStates.NoState
+            SetGeneralState()
         Else
             frmIBErrors.AddDebug(0, "Buy!", BuyOptCode)
         End If
@@ -1696,12 +1698,12 @@ GetSubscriptions_exit:
                     Select Case UCase(OP.IBOrder.Action)
                         Case "BUY"
                             If OP.filled > 0 Then
-                                dblTot += OP.avgFillPrice
+                                dblTot += OP.avgFillPrice * CInt(OP.filled)
                                 intTot += CInt(OP.filled)
                             End If
                         Case "SELL"
                             If Math.Abs(OP.filled) > 0 Then
-                                dblNowTot += Math.Abs(OP.avgFillPrice)
+                                dblNowTot += Math.Abs(OP.avgFillPrice) * Math.Abs(CInt(OP.filled))
                                 intNowTot += Math.Abs(CInt(OP.filled))
                             End If
                     End Select
@@ -1952,8 +1954,10 @@ GetSubscriptions_exit:
                 FastTradeConID = intThisID
                 BuyOptCode = OptCode
                 SendBuyOrder()
-                mintGenState = GeneralStates.BuyWaitState
-                SetGeneralState()
+                If Len(BuyOrderError) = 0 Then
+                    mintGenState = GeneralStates.BuyWaitState
+                    SetGeneralState()
+                End If
             End If
         End If
         SetPositionLabel("pending")
@@ -2410,7 +2414,7 @@ GetSubscriptions_exit:
         mintErrorCounter -= 1
         Select Case mintErrorCounter
             Case 0
-                tmrErrorMsg.Enabled = False
+                tmrErrorMsg.Enabled = mintWarningCount > 0
                 lblSellError.Visible = False
             Case 2
                 lblSellError.BackColor = MyBackColor
