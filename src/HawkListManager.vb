@@ -66,6 +66,7 @@ Namespace IB_Data_Feed
 
 		Private Sub AddStock(ByRef rStock As TrackVolume, Optional ByVal vblnWrite As Boolean = False)
 			On Error Resume Next
+			If Stocks.ContainsKey(rStock.Code) Then Exit Sub
 			Stocks.Add(rStock.Code, rStock)
 			' Subscribe uses one retry each time it finds a price. OneSecondEvent only picks
 			' stocks with retries left, and PeriodicCleanup refills them.
@@ -111,6 +112,7 @@ Namespace IB_Data_Feed
 				vStock = Stocks.Values(i - 1)
 				vStock.ClearAll()
 			Next
+			Array.Clear(_ConIDs, 0, _ConIDs.Length)
 			OSM.RemoveHawkAllItems(True)
 		End Sub
 #End Region
@@ -182,6 +184,7 @@ Namespace IB_Data_Feed
 								If vStock.Options.Count > MaxVolTrack + 1 Then vStock.HasExtraHawk = True
 
 							ElseIf vStock.LastActiveCount < 4 Then   'Market CHanged? Or was market closed at start?
+								vStock.RolloverDays = -99
 								Subscribe(vStock)
 								AllHaveOptions = False
 							End If
@@ -270,6 +273,7 @@ Namespace IB_Data_Feed
 				vOption = OLM.FindNearestOption(SortedPuts, msngLastPrice)
 				If IsNothing(vOption) = False Then
 					vIndex = SortedPuts.IndexOfKey(vOption.Strike)
+					vOptionLow = Nothing
 					vOptionLow = SortedPuts.Values(vIndex - 1)
 					If _ConIDs(2) <> vOption.ConId Then 'see if Stock is already Subscribed
 						SubscribeOption(vOption, 2)
