@@ -161,7 +161,9 @@ Public Class OptionControl
                     Case Else
                         OpenInterest.BackColor = AppCommon.MyWarningBackColor
                         OpenInterest.ForeColor = AppCommon.MyBackColor
-                        OpenInterest.Font = New System.Drawing.Font(lblLast.Font, FontStyle.Italic)
+                        If Not OpenInterest.Font.Italic Then
+                            OpenInterest.Font = New System.Drawing.Font(lblLast.Font, FontStyle.Italic)
+                        End If
                         OpenInterest.Text = FormatNumber(mOInt, 0, False, False, False)
                 End Select
             End If
@@ -356,6 +358,11 @@ Public Class OptionControl
         LowPrice.Text = ""
         lDelta.Text = ""
         mLastImpVol = 0
+        mLastImpBad = False
+        mLastImpHigh = False
+        lImpVol.ForeColor = Me.lblImpVol.ForeColor
+        lImpVol.BackColor = Color.Transparent
+        lImpVol.Font = lblLast.Font
         lImpVol.Text = ""
         imgImpVolWarning.Visible = False
     End Sub
@@ -385,13 +392,13 @@ Public Class OptionControl
         lAskSize.ForeColor = Me.ForeColor
         lBidPrice.ForeColor = Me.ForeColor
         lBidSize.ForeColor = Me.ForeColor
-        PriceSpread.ForeColor = Me.ForeColor
-        Volume.ForeColor = Me.ForeColor
-        OpenInterest.ForeColor = Me.ForeColor
+        If mblnBadSpread Then PriceSpread.ForeColor = AppCommon.MyBackColor Else PriceSpread.ForeColor = Me.ForeColor
+        If mblnBadVolume Then Volume.ForeColor = AppCommon.MyBackColor Else Volume.ForeColor = Me.ForeColor
+        If mOInt <> 0 And mOInt < 500 Then OpenInterest.ForeColor = AppCommon.MyBackColor Else OpenInterest.ForeColor = Me.ForeColor
         HighPrice.ForeColor = Me.ForeColor
         LowPrice.ForeColor = Me.ForeColor
         lDelta.ForeColor = Me.ForeColor
-        lImpVol.ForeColor = Me.ForeColor
+        If mLastImpBad Then lImpVol.ForeColor = AppCommon.MyBackColor Else lImpVol.ForeColor = Me.ForeColor
     End Sub
 
     Friend Sub FixBidAskMarkers()
