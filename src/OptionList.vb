@@ -72,14 +72,14 @@ Friend Class OptionList
                 MaxBlocks = 1
             Else
                 ' Otherwise MaxBlocks counts expiries up to 35 days ahead. For example, expiries
-                ' 3, 10 and 40 days out stop the loop at N = 2 and give MaxBlocks = 1. If no
+                ' 3, 10 and 40 days out stop the loop at N = 2 and give MaxBlocks = 2. If no
                 ' expiry is past the target, all of them are used.
                 TargetMaxDate = Today.AddDays(35)
 
                 MaxBlocks = SortedExpiryDates.Count
                 For N = 0 To SortedExpiryDates.Count - 1
                     If SortedExpiryDates.Values(N) > TargetMaxDate Then
-                        MaxBlocks = N - 1
+                        MaxBlocks = N
                         If MaxBlocks < 0 Then MaxBlocks = 0
                         If MaxBlocks > 3 Then
                             MaxBlocks = 3
@@ -314,6 +314,7 @@ Friend Class OptionList
             Opt = Options.Item(n)
             DaysToExpire = CInt((Opt.ExpiryDate - Today.Date).TotalDays)
             If DaysToExpire >= 0 Then
+                intBlock = -1
                 intBlock = CInt(DaysForBlock.Item(DaysToExpire.ToString))
                 If intBlock >= 0 Then
                     Opt.StrikeString = FormatNumber(Opt.Strike, 2, 0, 0, 0)
@@ -422,17 +423,21 @@ Friend Class OptionList
         SortedExpiryDates = New Generic.SortedList(Of String, Date)
         DaysForBlock = New Collection
 
+        Dim AllExpiryDates As New Generic.SortedList(Of String, Date)
         For Each ExpiryString In expirations
             ExpiryDate = AppCommon.ExpiryStringToDate(ExpiryString)
-            If ExpiryDate > Yesterday Then
-                SortedExpiryDates.Add(ExpiryString, ExpiryDate)
-                ExpiryBlocks(intBlock) = ExpiryDate
-                DaysToExpire = CInt((ExpiryDate.Date - Today.Date).TotalDays)
-                ExpiryBlockDays(intBlock) = DaysToExpire
-                DaysForBlock.Add(intBlock, DaysToExpire.ToString)
-                intBlock += 1
-                If intBlock >= MaxOptionBlocks Then Exit For
-            End If
+            If ExpiryDate > Yesterday Then AllExpiryDates.Add(ExpiryString, ExpiryDate)
+        Next
+
+        For Each ExpiryString In AllExpiryDates.Keys
+            ExpiryDate = AllExpiryDates(ExpiryString)
+            SortedExpiryDates.Add(ExpiryString, ExpiryDate)
+            ExpiryBlocks(intBlock) = ExpiryDate
+            DaysToExpire = CInt((ExpiryDate.Date - Today.Date).TotalDays)
+            ExpiryBlockDays(intBlock) = DaysToExpire
+            DaysForBlock.Add(intBlock, DaysToExpire.ToString)
+            intBlock += 1
+            If intBlock >= MaxOptionBlocks Then Exit For
         Next
         ' This is -1 when no expiry qualifies.
         HighestOptionBlock = SortedExpiryDates.Count - 1
@@ -496,7 +501,7 @@ Friend Class OptionList
         ' A price under 0.01 leaves only the copied header fields.
         If vsngPrice < 0.01 Then Exit Sub
 
-        ' With Index 20 and vintUpDown 5, this range covers indexes 14 to 24 of block 0.
+        ' With Index 20 and vintUpDown 5, this range covers indexes 15 to 25 of block 0.
         List = OLFull.GetSortedCalls(0)
         Opt = FindNearestOption(List, vsngPrice)
         If IsNothing(Opt) = False Then
@@ -505,14 +510,14 @@ Friend Class OptionList
                 If Index + vintUpDown >= .Count Then
                     UpperIndex = .Count - 1
                 Else
-                    UpperIndex = Index + vintUpDown - 1
+                    UpperIndex = Index + vintUpDown
                 End If
                 HighOpt = .Values(UpperIndex)
                 PriceHigh = HighOpt.Strike
                 If Index - vintUpDown < 1 Then
                     LowerIndex = 0
                 Else
-                    LowerIndex = Index - vintUpDown - 1
+                    LowerIndex = Index - vintUpDown
                 End If
                 LowOpt = .Values(LowerIndex)
                 PriceLow = LowOpt.Strike
@@ -530,14 +535,14 @@ Friend Class OptionList
                     If Index + vintUpDown >= .Count Then
                         UpperIndex = .Count - 1
                     Else
-                        UpperIndex = Index + vintUpDown - 1
+                        UpperIndex = Index + vintUpDown
                     End If
                     HighOpt = .Values(UpperIndex)
                     If PriceHigh > HighOpt.Strike Then PriceHigh = HighOpt.Strike
                     If Index - vintUpDown < 1 Then
                         LowerIndex = 0
                     Else
-                        LowerIndex = Index - vintUpDown - 1
+                        LowerIndex = Index - vintUpDown
                     End If
                     LowOpt = .Values(LowerIndex)
                     If PriceLow < LowOpt.Strike Then PriceLow = LowOpt.Strike
@@ -552,7 +557,7 @@ Friend Class OptionList
                 If Opt.Strike > PriceHigh Then Continue For
                 Options.Add(Opt, Opt.OptCode)
             Next
-            HighestExpiryDays = .HighestOptionBlock
+            HighestExpiryDays = .HighestExpiryDays
             For Index = 0 To HighestOptionBlock - 1
                 ExpiryBlocks(Index) = .ExpiryBlocks(Index)
                 ExpiryBlockDays(Index) = .ExpiryBlockDays(Index)
@@ -592,8 +597,8 @@ Friend Class OptionList
 
             localIndex = keys.BinarySearch(vsngPrice)
             If localIndex < 0 Then
-                'not in list, return the next one above
-                Return list.Values(-1 - localIndex)
+                'not in list, return the next one above, or the highest when none is above
+                Return list.Values(Math.Min(-1 - localIndex, list.Count - 1))
             End If
             Return list.Values(localIndex)
         Else
