@@ -168,10 +168,10 @@ Friend Class OptionListManager
 
 			If pos < 0 Then
 				' With no exact key, Not pos is the insertion index, so the next higher strike is
-				' picked. For keys 100 and 105 and a price of 102, BinarySearch returns -2 and Not
-				' gives 1, which picks 105.
-				bestMatchKey = list.Keys.Item(Not pos)
-				bestMatchValue = list.Values.Item(Not pos)
+				' picked, or the highest strike when none is higher. For keys 100 and 105 and a
+				' price of 102, BinarySearch returns -2 and Not gives 1, which picks 105.
+				bestMatchKey = list.Keys.Item(Math.Min(Not pos, list.Count - 1))
+				bestMatchValue = list.Values.Item(Math.Min(Not pos, list.Count - 1))
 			Else
 				bestMatchKey = list.Keys.Item(pos)
 				bestMatchValue = list.Values.Item(pos)
