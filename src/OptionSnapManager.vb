@@ -688,11 +688,12 @@ Friend Class OptionSnapManager
                         Where (x.Value.Contains(2))
 
             For Each vkvp In query
-                ' Owner 2 is stripped from every list. Only contracts left with no owner are
-                ' dropped.
-                vkvp.Value.Remove(2)
-                If vkvp.Value.Count = 0 Then
+                ' Owner 2 is stripped from lists shared with other owners. Contracts held only by
+                ' owner 2 keep that claim until they are dropped.
+                If vkvp.Value.Count = 1 Then
                     RemoveMe.Add(vkvp.Key)
+                Else
+                    vkvp.Value.Remove(2)
                 End If
             Next
             Dim vOPrice As OptionPrice
