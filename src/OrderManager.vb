@@ -38,9 +38,24 @@ Class OrderManager
         ' loaded from the server.
         OnePlace.OptInfo = New OptionInfo
         OnePlace.OrderID = order.OrderId
-        ' If the ID is already in the list, the Add error is skipped and the existing entry is
-        ' kept. The screens still get this new object.
-        AllOrderDetails.Add(OnePlace.OrderID, OnePlace)
+        ' A placeholder made by a status update is replaced, keeping its status. Any other entry
+        ' already in the list is kept. The screens still get this new object.
+        If AllOrderDetails.ContainsKey(OnePlace.OrderID) AndAlso AllOrderDetails.Item(OnePlace.OrderID).ConID = 0 Then
+            With AllOrderDetails.Item(OnePlace.OrderID)
+                OnePlace.status = .status
+                OnePlace.filled = .filled
+                OnePlace.remaining = .remaining
+                OnePlace.avgFillPrice = .avgFillPrice
+                OnePlace.lastFillPrice = .lastFillPrice
+                OnePlace.whyHeld = .whyHeld
+                OnePlace.lastUpdate = .lastUpdate
+                OnePlace.CanCancel = .CanCancel
+                OnePlace.Completed = .Completed
+            End With
+            AllOrderDetails.Item(OnePlace.OrderID) = OnePlace
+        Else
+            AllOrderDetails.Add(OnePlace.OrderID, OnePlace)
+        End If
         If AppCommon.OpenOrdersVisible Then frmOpenOrders.OrderStatusUpdate(OnePlace)
         If AppCommon.FastTradeVisible Then FastTrade.OrderStatusUpdate(OnePlace)
         ' Orders seen from the server raise the highest-used number, so new IDs do not clash with
@@ -370,12 +385,10 @@ Class OrderManager
     Friend Sub ProcessOrderNowFast(ByRef contractInfo As IBApi.Contract, ByRef orderInfo As IBApi.Order, ByRef OptInfo As OptionInfo)
         On Error Resume Next
         Dim PlacedOrder As OrderPlaced
-        ' Reserves the next number and sends at once, skipping the pending queue. Here the entry
-        ' is recorded after placeOrder.
+        ' Reserves the next number and sends at once, skipping the pending queue. The entry is
+        ' recorded before placeOrder.
         SetNextOrderID(mNextValidOrderID + 1, True)
 
-
-        AppCommon.IBTWS.placeOrder(mNextValidOrderID, contractInfo, orderInfo)
 
         PlacedOrder = New OrderPlaced()
         With PlacedOrder
@@ -384,6 +397,7 @@ Class OrderManager
             .StockCode = contractInfo.Symbol
             .OptCode = contractInfo.LocalSymbol
             .IBOrder = orderInfo
+            .FixAccountStatus()
             .Contracts = orderInfo.TotalQuantity
             .Price = orderInfo.LmtPrice
             .OptInfo = OptInfo
@@ -398,6 +412,8 @@ Class OrderManager
 
             AllOrderDetails.Add(.OrderID, PlacedOrder)
         End With
+
+        AppCommon.IBTWS.placeOrder(mNextValidOrderID, contractInfo, orderInfo)
 
     End Sub
 
