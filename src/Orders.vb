@@ -105,7 +105,7 @@ Public Class PositionManager
             End With
         Next
 
-        If TotalSize > 0 Then Return TotalCost / TotalSize
+        If TotalSize <> 0 Then Return TotalCost / TotalSize
 
         For Each pos As OnePosition In All.Values
             With pos
@@ -118,7 +118,7 @@ Public Class PositionManager
             End With
         Next
 
-        If TotalSize > 0 Then AvgCost = TotalCost / TotalSize
+        If TotalSize <> 0 Then AvgCost = TotalCost / TotalSize
         Return AvgCost
     End Function
     ''' <summary>
@@ -136,7 +136,7 @@ Public Class PositionManager
             End With
         Next
 
-        If TotalSize > 0 Then Return TotalSize
+        If TotalSize <> 0 Then Return TotalSize
 
         For Each pos As OnePosition In All.Values
             With pos
@@ -159,7 +159,7 @@ Public Class PositionManager
             End With
         Next
 
-        If TotalSize > 0 Then Return TotalSize
+        If TotalSize <> 0 Then Return TotalSize
 
         For Each pos As OnePosition In All.Values
             With pos
@@ -193,22 +193,22 @@ Public Class PositionManager
                         Else
                             If AudioLogVisible Then
                                 AudioMessage("Bid is unknown. Try again.")
-                                GetPricePlaced = True
                             End If
+                            GetPricePlaced = True
                             OSM.StartOptionX(.contract.LocalSymbol, .contract.Symbol, False)
                         End If
                     Else
                         If AudioLogVisible Then
                             AudioMessage("Need to track the options. Try again.")
-                            GetPricePlaced = True
                         End If
+                        GetPricePlaced = True
                         OSM.StartOptionX(.contract.LocalSymbol, .contract.Symbol, False)
                     End If
                 End If
             End With
         Next
-        ' "No positions to exit." is also spoken when a retry was needed but the audio log is
-        ' hidden.
+        ' "No positions to exit." is spoken only when no exit was placed and no retry is
+        ' needed.
         If Not ExitPlaced Then
             If Not GetPricePlaced Then
                 AudioMessage("No positions to exit.")
