@@ -17,6 +17,7 @@ Public Class ProfitScale
   Private msngSellPrice As Single
   Private msngSellOffsetPrice As Single
   Private mintSellLabel As Integer
+  Private mfntLabels As Font
 
 
   Public Event ClickLabel(ByVal PriceOffset As Single)
@@ -108,8 +109,8 @@ Public Class ProfitScale
         mintSellLabel = intLabelIndex
         labelArray(intLabelIndex).BorderStyle = BorderStyle.Fixed3D
         labelArray(intLabelIndex).TextAlign = ContentAlignment.MiddleLeft
-        picCheckbox.Top = labelArray(intLabelIndex).Top - 5
       End If
+      picCheckbox.Top = labelArray(mintSellLabel).Top - 5
 
       ' The marked label shows sell price minus buy cost, not its scale value.
       labelArray(mintSellLabel).Text = FormatNumber(msngSellOffsetPrice, 2)
@@ -251,6 +252,8 @@ Public Class ProfitScale
       labelArray(intC).Size = sizeSized
       labelArray(intC).Font = fntSized
     Next
+    If mfntLabels IsNot Nothing AndAlso mfntLabels IsNot fntSized Then mfntLabels.Dispose()
+    mfntLabels = fntSized
     mintPicOffset = (Me.ClientSize.Height - intHeight) \ 2
     MoveColorBar(msngLastGain)
 
@@ -270,6 +273,7 @@ Public Class ProfitScale
     Do
       Dim fntTest As New Font("Calibri", sngSize)
       Dim sizeActual As Size = TextRenderer.MeasureText(strText, fntTest)
+      fntTest.Dispose()
       If sizeActual.Height > sizeAvailable.Height OrElse _
        sizeActual.Width > sizeAvailable.Width Then
         sngSize -= 1
