@@ -28,7 +28,7 @@ Namespace IB_Data_Feed
         TickFBars.Add(objTickFBar, vstrCode)
       Else
         objTickFBar = DirectCast(TickFBars(vstrCode), RTBF)
-        objTickFBar.CurrentRTB = New OneRTB With {.Open = 0}
+        objTickFBar.CurrentRTB = New OneRTB With {.Open = 0, .Code = vstrCode}
       End If
 
       With objTickFBar
