@@ -201,10 +201,9 @@ Friend Class Requests
 
         If StockAreaLength > 0 Then
             vstrCodes = sm.GetString(RMLHawkStart, StockAreaLength)
-            vstrCodes = UCase(vstrCodes)
             vbytVersion = CByte(Asc(Mid(vstrCodes, StockAreaLength, 1)))
             If VersionHawkList = vbytVersion Then
-                HawkCodes = Trim(Left(vstrCodes, StockAreaLength - 1))
+                HawkCodes = UCase(Trim(Left(vstrCodes, StockAreaLength - 1)))
                 HawkCodesList = HawkCodes.Split(",")
 
                 Return HawkCodes
@@ -264,7 +263,6 @@ Friend Class Requests
         On Error Resume Next
         If BarAreaLength > 0 Then
             vstrCodes = sm.GetString(RMLBars, BarAreaLength)
-            vstrCodes = UCase(vstrCodes)
             vbytVersion = CByte(Asc(Mid(vstrCodes, BarAreaLength, 1)))
             If vbytVersion <> VersionRTBars Then Exit Sub
             If rHM.Stocks.Count = 0 Then Exit Sub
@@ -274,7 +272,7 @@ Friend Class Requests
                 ' reload counter, high byte first. With a size of 5, entry 3 starts at 2 * 7 + 1 =
                 ' 15, and its counter bytes are at 20 and 21.
                 vintSlot = ((J - 1) * (StockCodeSize + 2)) + 1
-                vstrCode = Trim(Mid(vstrCodes, vintSlot, StockCodeSize))
+                vstrCode = UCase(Trim(Mid(vstrCodes, vintSlot, StockCodeSize)))
                 If Len(vstrCode) > 0 Then
                     With rHM.Stocks
                         If Not IsNothing(.Item(vstrCode)) Then
@@ -415,7 +413,7 @@ Public Class StockBarManager
             RequestRealTimeBars(Code, vrTC.ReqID)
             vrTC.RTBSubscribedAt = Now
         End If
-        If vrTC.Slot = 0 Then
+        If vrTC.Slot = 0 AndAlso Items.Count > vintCurrentCount Then
             vrTC.Slot = GetSlot()
             WriteBarCode(vrTC)
         End If
@@ -578,7 +576,7 @@ Public Class StockBarManager
         Dim vintReqID As Integer
 
         On Error Resume Next
-        Dim vrTC As New RTB
+        Dim vrTC As RTB = Nothing
         vrTC = Items(Code)
         If Not IsNothing(vrTC) Then
             vintReqID = vrTC.ReqID
