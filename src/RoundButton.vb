@@ -85,7 +85,10 @@ Public Class RoundButton
     ' drawing and mouse input to it.
     Dim intSize As Integer = Math.Min(Me.Width, Me.Height)
     gp.AddEllipse(0, 0, intSize, intSize)
+    Dim oldRegion As Region = Me.Region
     Me.Region = New Region(gp)
+    gp.Dispose()
+    If oldRegion IsNot Nothing Then oldRegion.Dispose()
 
     Using brushBack As New SolidBrush(Me.BackColor)
       e.Graphics.FillEllipse(brushBack, 0, 0, intSize, intSize)
