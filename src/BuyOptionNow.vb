@@ -43,6 +43,7 @@ Public Class BuyOptionNow
     IBContract = New IBApi.Contract
     IBOrder.Action = "Buy"
     IBOrder.OrderType = "LMT"
+    IBOrder.Account = vAccount
 
     OrderError = ""
 
@@ -92,7 +93,7 @@ Public Class BuyOptionNow
 
   Private Sub SendOrder()
 
-    On Error Resume Next
+    On Error GoTo SendFailed
 
     ' Checks report through OrderError, and any text there stops the order.
     OrderIsValid()
@@ -121,6 +122,10 @@ Public Class BuyOptionNow
     End With
 
     AppCommon.IBOM.ProcessOrderNowFast(IBContract, IBOrder, OptInfo)
+    Exit Sub
+
+SendFailed:
+    OrderError = "Order not sent: " & Err.Description
 
   End Sub
 

@@ -34,7 +34,7 @@ Public Class SellOptionNow
 
     On Error Resume Next
 
-    vAccount.Replace("+", "")
+    vAccount = vAccount.Replace("+", "")
 
     OptCode = vOptCode
     StockCode = vStockCode
@@ -48,6 +48,7 @@ Public Class SellOptionNow
     IBContract = New IBApi.Contract
     IBOrder.Action = "Sell"
     IBOrder.OrderType = "LMT"
+    IBOrder.Account = vAccount
     MyOrder.Contracts = intContracts
 
     OrderError = ""
@@ -84,7 +85,7 @@ Public Class SellOptionNow
 
   Private Sub SendOrder()
 
-    On Error Resume Next
+    On Error GoTo SendFailed
 
     ' Checks report through OrderError, and any text there stops the order. When both checks fail,
     ' the contracts message is the one kept.
@@ -115,6 +116,10 @@ Public Class SellOptionNow
     End With
 
     AppCommon.IBOM.ProcessOrderNowFast(IBContract, IBOrder, OptInfo)
+    Exit Sub
+
+SendFailed:
+    OrderError = "Order not sent: " & Err.Description
 
   End Sub
 
