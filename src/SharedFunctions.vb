@@ -54,6 +54,7 @@ Module SharedFunctions
     Public Sub StartFastTimer()
         On Error Resume Next
         If FastTimerRunning Then Exit Sub
+        FastTimerRunning = True
         tmrFast.Start()
     End Sub
     Public Sub StopFastTimer()
