@@ -57,7 +57,7 @@ Public Class Stock
                 .Volume = b1.Volume
             Else
                 If .High < b1.High Then .High = b1.High
-                If .Low > b1.Low Then .Low = b1.Low
+                If b1.Low >= 0.01 AndAlso .Low > b1.Low Then .Low = b1.Low
                 .Volume += b1.Volume
             End If
             ' High and Low are widened to take in Open and Close.
