@@ -203,10 +203,10 @@ Finished:
                     If mstk.ReqID > 0 Then
                         If AppCommon.IBBugLog.Ready Then AppCommon.IBBugLog.Add("Process queue " & stCode)
                         RequestHistory(stCode, mstk.ReqID)
-                        HQueue.Remove(1)
+                        If HQueue.Contains(stCode) Then HQueue.Remove(stCode)
                     Else
                         ' A stock without a request ID leaves the queue without a request.
-                        HQueue.Remove(1)
+                        If HQueue.Contains(stCode) Then HQueue.Remove(stCode)
                         UpdateBackFillcount()
                     End If
                 End If
