@@ -439,12 +439,17 @@ Public Class StockBarManager
     ''' <summary>
     ''' Returns the first slot at or after NextSlot that no item holds, wrapping past MaxStocks back
     ''' to 1. NextSlot is not advanced on return, so repeated calls give the same slot until an item
-    ''' takes it. With slots 1 and 2 used and NextSlot 1, the result is 3.
+    ''' takes it. With slots 1 and 2 used and NextSlot 1, the result is 3. When every slot is held, 0
+    ''' is returned.
     ''' </summary>
     Friend Function GetSlot() As Integer
         Dim vbp As Boolean
+        Dim vintUsed As Integer
 
-
+        For Each vrTC As RTB In Items
+            If vrTC.Slot >= 1 AndAlso vrTC.Slot <= MaxStocks Then vintUsed += 1
+        Next
+        If vintUsed >= MaxStocks Then Return 0
         For Each vrTC As RTB In Items
             If vrTC.Slot = NextSlot Then
                 NextSlot += 1

@@ -82,13 +82,21 @@ Class StockTickManager
     ''' <summary>
     ''' Slot 0 means unassigned. Slots run 1 to MaxStocks and wrap back to 1. If NextSlot is taken,
     ''' it advances and the whole scan repeats. The returned slot is claimed only when the caller
-    ''' stores it.
+    ''' stores it. When every slot is held, 0 is returned.
     ''' </summary>
     Friend Function GetSlot() As Integer
         ' すべて確認して未使用のスロットを見つける
         On Error Resume Next
         Dim T As OneTick
         Dim SlotIsUsed As Boolean
+        Dim UsedCount As Integer = 0
+        For Each T In Items
+            If T.Slot >= 1 AndAlso T.Slot <= MaxStocks Then UsedCount += 1
+        Next T
+        If UsedCount >= MaxStocks Then
+            GetSlot = 0
+            Exit Function
+        End If
         For Each T In Items
             If T.Slot = NextSlot Then
                 NextSlot += 1
