@@ -42,7 +42,7 @@ Public Class TransparentPictureBox
     End Property
 
     Friend Function ShouldSerializeBackColor() As Boolean
-        Return BackColor = DefaultBackground
+        Return BackColor <> DefaultBackground
     End Function
 
     Friend Sub ResetBackground()
