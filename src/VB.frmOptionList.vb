@@ -458,7 +458,7 @@ Friend Class frmOptionList
         AppCommon.OptionListVisible = False
 
         ' Make sure the key exists before the values are written.
-        My.Computer.Registry.CurrentUser.CreateSubKey(RegPath.Substring("HKEY_CURRENT_USER\".Length))
+        My.Computer.Registry.CurrentUser.CreateSubKey(RegPath.Substring("HKEY_CURRENT_USER\".Length)).Close()
 
         str = FormDimensionsToString(Me, False, False)
         sKey = "Location"
