@@ -332,7 +332,7 @@ Public Class frmATStatus
 
         ' CreateSubKey under CurrentUser takes a path relative to that hive, so the
         ' HKEY_CURRENT_USER\ prefix is stripped first.
-        My.Computer.Registry.CurrentUser.CreateSubKey(RegPath.Substring("HKEY_CURRENT_USER\".Length))
+        My.Computer.Registry.CurrentUser.CreateSubKey(RegPath.Substring("HKEY_CURRENT_USER\".Length)).Close()
         Const LocationName As String = "Location"
         Dim strValue As String = libStrings.FormDimensionsToString(Me, False, False)
         My.Computer.Registry.SetValue(RegPath, LocationName, strValue)
