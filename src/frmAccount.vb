@@ -117,7 +117,7 @@ Friend Class frmAccount : Implements IAppEventsInterface
 
         AppCommon.AccountsVisible = False
         ' CreateSubKey on CurrentUser needs a path without the hive name.
-        My.Computer.Registry.CurrentUser.CreateSubKey(RegPath.Substring("HKEY_CURRENT_USER\".Length))
+        My.Computer.Registry.CurrentUser.CreateSubKey(RegPath.Substring("HKEY_CURRENT_USER\".Length)).Close()
         ' Only "Left Top" is saved, so size is never restored. A minimized window saves "0 0 0 0
         ' 1" instead.
         Dim v As String = FormDimensionsToString(Me, False, True)
