@@ -79,8 +79,8 @@ Partial Friend Class frmAsk
 
         Me.Text = WindowTitle & mstrCode
 
-        ' If no tick exists for the code, the stored values stay as they were and the Last label
-        ' shows the previous price.
+        ' If no tick exists for the code, the stored values and price labels are cleared.
+        t = Nothing
         t = TM.Items(mstrCode)
 
         If IsNothing(t) = False Then
@@ -107,7 +107,7 @@ Partial Friend Class frmAsk
             msngLastSpread = t.Ask - t.Bid
 
             msngLastMid = (t.Bid + t.Ask) * 0.5
-            If msngLastMid > 0.005 Then
+            If t.Bid > 0.005 And t.Ask > 0.005 Then
                 lMidPrice.Text = FormatNumber(msngLastMid, 2)
             Else
                 lMidPrice.Text = ""
@@ -122,6 +122,16 @@ Partial Friend Class frmAsk
 
             msngLastPrice = t.LastPrice
 
+        Else
+            msngLastBid = 0
+            msngLastAsk = 0
+            msngLastMid = 0
+            msngLastSpread = 0
+            msngLastPrice = 0
+            lBidPrice.Text = ""
+            lAskPrice.Text = ""
+            lMidPrice.Text = ""
+            lVWAP.Text = ""
         End If
 
         lLastPrice.Text = FormatNumber(msngLastPrice, 2)
@@ -207,7 +217,7 @@ Partial Friend Class frmAsk
         Dim sngTemp As Single
         If IsNothing(t) Then Exit Sub
 
-        ' Here both sides must be present. ChangedStock tests only the computed mid.
+        ' Here both sides must be present. ChangedStock applies the same test.
         If t.Bid > 0.005 And t.Ask > 0.005 Then
             lMidPrice.Text = FormatNumber((t.Bid + t.Ask) * 0.5, 2)
         Else
@@ -341,12 +351,14 @@ Partial Friend Class frmAsk
                     picPin.Visible = False
                     picFalling.Visible = False
                     ' A missing Last price gives a fraction above 1, so the rising marker stays
-                    ' hidden. Position 1 is still recorded, so it stays hidden until the position
-                    ' changes.
+                    ' hidden. Position 1 is not recorded then, so the marker is shown once a Last
+                    ' price arrives.
                     If t.LastPrice > 0.005 Then
                         picRising.Visible = True
+                        mintLastPosition = 1
+                    Else
+                        mintLastPosition = -2
                     End If
-                    mintLastPosition = 1
                 End If
             Case Else
                 If mintLastPosition <> 0 Then
@@ -411,7 +423,7 @@ Partial Friend Class frmAsk
         tmrFastUpdate.Enabled = False
 
         ' CreateSubKey takes a path relative to CurrentUser, so the hive prefix is stripped.
-        My.Computer.Registry.CurrentUser.CreateSubKey(RegPath.Substring("HKEY_CURRENT_USER\".Length))
+        My.Computer.Registry.CurrentUser.CreateSubKey(RegPath.Substring("HKEY_CURRENT_USER\".Length)).Close()
         Dim strTemp As String
         strTemp = FormDimensionsToString(Me, False, True)
         My.Computer.Registry.SetValue(RegPath, "Location", strTemp)
