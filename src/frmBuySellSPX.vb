@@ -238,7 +238,7 @@ Friend Class frmBuySellSPX
         BuySellSettingsSPXVisible = False
         ' CreateSubKey on CurrentUser takes a path relative to the hive, so the
         ' "HKEY_CURRENT_USER\" prefix is cut off.
-        My.Computer.Registry.CurrentUser.CreateSubKey(RegPath.Substring("HKEY_CURRENT_USER\".Length))
+        My.Computer.Registry.CurrentUser.CreateSubKey(RegPath.Substring("HKEY_CURRENT_USER\".Length)).Close()
         Dim TempDim As String = FormDimensionsToString(Me, False, True)
         My.Computer.Registry.SetValue(RegPath, "Location", TempDim)
     End Sub
