@@ -53,6 +53,10 @@ Friend Class frmCloseConfirm
     Friend OrderHolder As Boolean
     Friend Account As String
 
+    <System.Runtime.InteropServices.DllImport("user32.dll")>
+    Private Shared Function DestroyIcon(ByVal hIcon As IntPtr) As Boolean
+    End Function
+
 #End Region
 
 #Region "PROPERTIES"
@@ -206,7 +210,9 @@ Friend Class frmCloseConfirm
         Else
             picCall.Visible = False
             picPut.Visible = True
-            Me.Icon = System.Drawing.Icon.FromHandle(CType(imgList.Images(0), System.Drawing.Bitmap).GetHicon)
+            Dim hIcon As IntPtr = CType(imgList.Images(0), System.Drawing.Bitmap).GetHicon
+            Me.Icon = CType(System.Drawing.Icon.FromHandle(hIcon).Clone(), System.Drawing.Icon)
+            DestroyIcon(hIcon)
             mblnBackNotSet = True
             BackColor = SlightRed
         End If
@@ -896,8 +902,8 @@ Friend Class frmCloseConfirm
         End If
         ' The limit price is set even for a market order.
         IBOrder.LmtPrice = CStr(MyOrder.Price)
-        ' Order type comes from the close market checkbox here, replacing what OrderMode set.
-        If MarketOrder Then
+        ' Order type comes from the market checkbox of the side being sent, replacing what OrderMode set.
+        If If(vblnDump, MarketOrderDump, MarketOrder) Then
             IBOrder.OrderType = "MKT"
         Else
             IBOrder.OrderType = "LMT"
