@@ -173,6 +173,7 @@ Friend Class frmDebugSnap
         regpathmod = "HKEY_CURRENT_USER\".Length
         ' CreateSubKey is relative to CurrentUser, so the hive prefix is cut off the path.
         regok = My.Computer.Registry.CurrentUser.CreateSubKey(RegPath.Substring(regpathmod))
+        If regok IsNot Nothing Then regok.Close()
 
         inivalue = FormDimensionsToString(Me, False, False)
         My.Computer.Registry.SetValue(RegPath, inikey, inivalue)
