@@ -284,7 +284,7 @@ Friend Class frmHawk
         AppCommon.HawkVisible = False
 
         ' set the registry value
-        My.Computer.Registry.CurrentUser.CreateSubKey(RegPath.Substring("HKEY_CURRENT_USER\".Length))
+        My.Computer.Registry.CurrentUser.CreateSubKey(RegPath.Substring("HKEY_CURRENT_USER\".Length)).Close()
 
         Dim strData As String = libStrings.FormDimensionsToString(Me, False, False)
         My.Computer.Registry.SetValue(RegPath, "Location", strData)
