@@ -242,7 +242,7 @@ Friend Class frmIBErrors
 
         ' Skips the 18 characters of "HKEY_CURRENT_USER\" so the key is created under CurrentUser
         ' before SetValue writes to the full path.
-        My.Computer.Registry.CurrentUser.CreateSubKey(RegPath.Substring(18))
+        My.Computer.Registry.CurrentUser.CreateSubKey(RegPath.Substring(18)).Close()
         KeyName = "Location"
 
         Ret = FormDimensionsToString(Me, False, False)
