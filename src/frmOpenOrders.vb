@@ -454,7 +454,7 @@ Public Class frmOpenOrders
         ' At a client width of 756, the status label starts at 559 and the 123-pixel button at
         ' 253, which is 40% of 756 minus 123.
         lblStatus.Left = CInt(grd.Width * 0.74)
-        lblStatus.Width = lblStatus.Left - picSettingsBuySell.Width
+        lblStatus.Width = ClientSize.Width - lblStatus.Left - picSettingsBuySell.Width
         picSettingsBuySell.Left = ClientSize.Width - picSettingsBuySell.Width
         picSettingsBuySell.Top = lblTime.Top - 1
 
@@ -592,7 +592,7 @@ Public Class frmOpenOrders
 
         ' CreateSubKey under CurrentUser takes a path without the hive name, so the
         ' "HKEY_CURRENT_USER\" prefix is stripped.
-        My.Computer.Registry.CurrentUser.CreateSubKey(RegPath.Substring("HKEY_CURRENT_USER\".Length))
+        My.Computer.Registry.CurrentUser.CreateSubKey(RegPath.Substring("HKEY_CURRENT_USER\".Length)).Close()
         RegKey = "Location"
         RegData = libStrings.FormDimensionsToString(Me, False, False)
         My.Computer.Registry.SetValue(RegPath, RegKey, RegData)
