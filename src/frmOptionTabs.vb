@@ -276,11 +276,16 @@ Public Class frmOptionTabs
             Dim myRectangle As New RectangleF(0, 0, iWidth, iHeight)
 
             g.DrawString(dateText, myFont, myBrush, myRectangle, myFormat)
+            myFont.Dispose()
+            myBrush.Dispose()
             myFont = New Font("Arial", 6, FontStyle.Bold)
             myBrush = New SolidBrush(cColor)
             myFormat.Alignment = StringAlignment.Center
             myFormat.LineAlignment = StringAlignment.Far
             g.DrawString(subText, myFont, myBrush, myRectangle, myFormat)
+            myFont.Dispose()
+            myBrush.Dispose()
+            myFormat.Dispose()
 
         End Using
         Return myBitmap
@@ -399,6 +404,8 @@ Public Class frmOptionTabs
 
                 If .SortedStrikes.Count > 0 Then
                     grd.RowCount = .SortedStrikes.Count
+                    ReDim sngLastCallPrices(grd.RowCount - 1)
+                    ReDim sngLastPutPrices(grd.RowCount - 1)
                     Dim ix As Integer
                     If grd.RowCount > 0 Then
                         Dim raz As Integer
@@ -684,8 +691,8 @@ Public Class frmOptionTabs
     ''' update writes without a flash. Both arrays are zeroed on stock and tab changes, so a new
     ''' contract is never compared with the previous one's price.
     ''' </summary>
-    Private ReadOnly sngLastCallPrices(15) As Single
-    Private ReadOnly sngLastPutPrices(15) As Single
+    Private sngLastCallPrices(15) As Single
+    Private sngLastPutPrices(15) As Single
     Friend Sub UpdatePositions()
         On Error Resume Next
         Dim ConID As Integer
