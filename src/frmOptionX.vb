@@ -34,6 +34,8 @@ Partial Friend Class frmOptionX
     Friend MoveForm As Boolean
     Friend MoveForm_MousePosition As Point
 
+    Private Declare Function DestroyIcon Lib "user32" (ByVal hIcon As IntPtr) As Boolean
+
     Friend Property OptionFormID As Integer
         Get
             Return _FormID
@@ -112,7 +114,13 @@ Partial Friend Class frmOptionX
             picPut.Visible = True
             picPut.Left = lblStock.Width + lblStock.Left + 3
             ' The put icon comes from the only image in imgList, at index 0.
-            Me.Icon = System.Drawing.Icon.FromHandle(CType(imgList.Images(0), Bitmap).GetHicon())
+            Dim bmpPut As Bitmap = CType(imgList.Images(0), Bitmap)
+            Dim hPutIcon As IntPtr = bmpPut.GetHicon()
+            Dim icoPut As System.Drawing.Icon = System.Drawing.Icon.FromHandle(hPutIcon)
+            Me.Icon = CType(icoPut.Clone(), System.Drawing.Icon)
+            icoPut.Dispose()
+            DestroyIcon(hPutIcon)
+            bmpPut.Dispose()
             mblnBackNotSet = True   'just in case it hasn't been properly instantiated yet
             Me.BackColor = AppCommon.SlightRed
         End If
