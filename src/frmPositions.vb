@@ -532,7 +532,7 @@ Friend Class frmPositions
         PositionsVisible = False
 
         ' Strips the hive prefix, because CreateSubKey takes a path relative to CurrentUser.
-        My.Computer.Registry.CurrentUser.CreateSubKey(RegPath.Substring("HKEY_CURRENT_USER\".Length))
+        My.Computer.Registry.CurrentUser.CreateSubKey(RegPath.Substring("HKEY_CURRENT_USER\".Length)).Close()
 
         ' -- store location
         strData = FormDimensionsToString(Me, False, False)
