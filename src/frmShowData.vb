@@ -188,7 +188,7 @@ Public Class frmShowData
         On Error Resume Next
         ' if the user clicks on a stock and the symbol string is long enough, 
         ' generate a new entry in the feed grid.
-        If e.RowIndex >= Me.grd.RowCount - 1 Then
+        If e.RowIndex >= Me.grd.RowCount Then
             Exit Sub
         End If
         Dim strStockCode As String
