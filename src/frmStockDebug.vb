@@ -210,7 +210,7 @@ Friend Class frmStockDebug
         ' Clearing the flag first stops new rows from being recorded while the form closes.
         AppCommon.StockDebugVisible = False
         ' set registry last to survive error
-        My.Computer.Registry.CurrentUser.CreateSubKey(RegPath.Substring("HKEY_CURRENT_USER\".Length))
+        My.Computer.Registry.CurrentUser.CreateSubKey(RegPath.Substring("HKEY_CURRENT_USER\".Length)).Close()
         Dim strText As String = libStrings.FormDimensionsToString(Me, False, False)
         My.Computer.Registry.SetValue(RegPath, "Location", strText)
 
