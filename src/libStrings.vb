@@ -43,7 +43,7 @@ Module libStrings
             blnSetOthers = True
         Else
             For I = 1 To 4
-                If VarType(lngPieces(I)) <> vbLong Then
+                If VarType(lngPieces(I)) <> vbInteger Then
                     blnSetOthers = True
                     blnLookAtOthers = True
 
