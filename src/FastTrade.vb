@@ -1873,7 +1873,7 @@ GetSubscriptions_exit:
         rBM = Nothing
 
         ' CreateSubKey takes a path relative to CurrentUser, so the hive prefix is stripped.
-        My.Computer.Registry.CurrentUser.CreateSubKey(RegPath.Substring("HKEY_CURRENT_USER\".Length))
+        My.Computer.Registry.CurrentUser.CreateSubKey(RegPath.Substring("HKEY_CURRENT_USER\".Length)).Close()
 
         ActiveCalls = Nothing
         ActivePuts = Nothing

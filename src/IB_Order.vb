@@ -283,7 +283,7 @@ Public Class OrderSettings
         Else
             ' CreateSubKey takes a path relative to HKEY_CURRENT_USER, so the hive prefix is
             ' stripped first.
-            My.Computer.Registry.CurrentUser.CreateSubKey(RegPath.Substring(Len("HKEY_CURRENT_USER\")))
+            My.Computer.Registry.CurrentUser.CreateSubKey(RegPath.Substring(Len("HKEY_CURRENT_USER\"))).Close()
             UserChanged = False
         End If
 

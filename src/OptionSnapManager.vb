@@ -1629,7 +1629,7 @@ Friend Class OptionSnapManager
         ' CreateSubKey takes a path relative to CurrentUser, so the hive prefix of RegPath is cut
         ' off. With the key in place, the Registry.GetValue calls return their given defaults for
         ' missing values.
-        My.Computer.Registry.CurrentUser.CreateSubKey(RegPath.Substring("HKEY_CURRENT_USER\".Length))
+        My.Computer.Registry.CurrentUser.CreateSubKey(RegPath.Substring("HKEY_CURRENT_USER\".Length)).Close()
     End Sub
 
 End Class

@@ -770,7 +770,7 @@ Class OrderManager
             TradeCount = CInt(strTrades)
             TradeConfirm = CInt(My.Computer.Registry.GetValue(RegPath, "TradeConfirm", ""))
         Else
-            My.Computer.Registry.CurrentUser.CreateSubKey(RegPath.Substring("HKEY_CURRENT_USER\".Length))
+            My.Computer.Registry.CurrentUser.CreateSubKey(RegPath.Substring("HKEY_CURRENT_USER\".Length)).Close()
             TradeCount = 0
             TradeConfirm = 0
             My.Computer.Registry.SetValue(RegPath, "TradeCount", CStr(TradeCount))

@@ -155,7 +155,7 @@ Friend Class frmAudioLog
         AudioLogVisible = False
         ' CurrentUser takes a path relative to itself, so the hive prefix is cut off the full
         ' path.
-        My.Computer.Registry.CurrentUser.CreateSubKey(RegPath.Substring("HKEY_CURRENT_USER\".Length))
+        My.Computer.Registry.CurrentUser.CreateSubKey(RegPath.Substring("HKEY_CURRENT_USER\".Length)).Close()
         Dim s As String, I As Integer, j As Integer
         s = FormDimensionsToString(Me, False, False)
         My.Computer.Registry.SetValue(RegPath, "Location", s)

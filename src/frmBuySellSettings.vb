@@ -327,7 +327,7 @@ Friend Class frmBuySellSettings
         On Error Resume Next
         BuySellSettingsVisible = False
         tmrBlink.Enabled = False
-        My.Computer.Registry.CurrentUser.CreateSubKey(RegPath.Substring("HKEY_CURRENT_USER\".Length))
+        My.Computer.Registry.CurrentUser.CreateSubKey(RegPath.Substring("HKEY_CURRENT_USER\".Length)).Close()
         Dim TempDim As String = FormDimensionsToString(Me, False, True)
         My.Computer.Registry.SetValue(RegPath, "Location", TempDim)
     End Sub

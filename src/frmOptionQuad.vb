@@ -1508,7 +1508,7 @@ Friend Class frmOptionQuad
         Dim s As String
         ' create key if not there.
 
-        My.Computer.Registry.CurrentUser.CreateSubKey(RegPath.Substring(Len("HKEY_CURRENT_USER\")))
+        My.Computer.Registry.CurrentUser.CreateSubKey(RegPath.Substring(Len("HKEY_CURRENT_USER\"))).Close()
         strKey = "Location"
         s = FormDimensionsToString(Me, False, False)
         My.Computer.Registry.SetValue(RegPath, strKey, s)

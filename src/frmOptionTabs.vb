@@ -854,7 +854,7 @@ Public Class frmOptionTabs
         ' Substring(18) drops "HKEY_CURRENT_USER\" (17 letters plus the backslash), leaving the
         ' subkey path that CreateSubKey expects under CurrentUser.
         Dim sKey As String = RegPath.Substring(18)
-        My.Computer.Registry.CurrentUser.CreateSubKey(sKey)
+        My.Computer.Registry.CurrentUser.CreateSubKey(sKey).Close()
         Dim sz As String = FormDimensionsToString(Me, False, False)
         My.Computer.Registry.SetValue(RegPath, "Location", sz)
         Dim razp As Integer
