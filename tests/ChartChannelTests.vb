@@ -35,6 +35,8 @@ Namespace IB_Data_Feed.Tests
             Dim Before As String = RequestIDs("SPY")
             Dim Counter As Integer = F.Ui(Function() CType(HM.Stocks("SPY"), Stock).ReloadCounter) + 2
             Dim Entry As String = "SPY  " & ChrW(Counter \ 256) & ChrW(Counter Mod 256)
+            ' The area's version bytes come out as letters ("d", "e"), which are taken as they are.
+            F.Ui(Sub() AppSharedMemory.SMIBI.WriteByte(99, 12))
             F.WriteArea(Feed.BarArea, Feed.BarAreaLength, Entry, 12)
             Assert.True(WaitUntil(Function() RequestIDs("SPY").Split(" "c).Zip(Before.Split(" "c), Function(a, b) a <> b).All(Function(x) x), 10), "not renewed")
             Dim After As String = RequestIDs("SPY")

@@ -116,6 +116,8 @@ Namespace IB_Data_Feed.Tests
         <Fact>
         Public Sub HawkListWatchesOptionsAndExportsGems()
             SpyChain()
+            ' The list's version byte comes out as a letter ("d"), which is taken as it is.
+            F.Ui(Sub() AppSharedMemory.SMIBI.WriteByte(99, 14))
             F.WriteArea(Feed.HawkArea, Feed.StockAreaLength, "SPY,AAPL", 14)
             Assert.True(F.WaitFor(Function() AppCommon.HLM.Stocks.ContainsKey("AAPL") AndAlso Quoted(AppCommon.HawkOFID, "AAPL"), 150), "no hawk quote")
             Assert.True(F.WaitFor(Function()

@@ -157,5 +157,30 @@ Namespace IB_Data_Feed.Tests
             Assert.True(F.Ui(Function() Feed.Form(Of frmIBErrors).grd.Rows.Cast(Of DataGridViewRow).Any(
                                  Function(r) CStr(r.Cells(0).Value) = CStr(Ids(1)) AndAlso CStr(r.Cells(3).Value) = "Tick Stale/missing from IB")))
         End Sub
+
+        ''' <summary>Slots (GetSlot of ticks and bars): with every slot held, 0 comes back instead of an endless search.</summary>
+        <Fact>
+        Public Sub FullSlotTablesGiveNoSlot()
+            Dim T As New StockTickManager With {.MaxStocks = 2}
+            Dim B As New StockBarManager With {.MaxStocks = 2}
+            For Slot As Integer = 1 To 2
+                T.Items.Add(New OneTick With {.Code = "S" & Slot, .Slot = Slot}, "S" & Slot)
+                B.Items.Add(New RTB With {.Code = "S" & Slot, .Slot = Slot}, "S" & Slot)
+            Next
+            Assert.Equal({0, 0}, {T.GetSlot(), B.GetSlot()})
+        End Sub
+
+        ''' <summary>Option chain (GotExpiry, BuildLists): expiries arriving latest first are kept nearest first, and a
+        ''' single expiry within five weeks gives one block to request.</summary>
+        <Fact>
+        Public Sub OptionListKeepsNearestExpiryFirst()
+            Dim L As OptionList = F.Ui(Function()
+                                           Dim O As New OptionList With {.StockCode = "NEAR"}
+                                           O.GotExpiry(New HashSet(Of String) From {Today.AddDays(40).ToString("yyyyMMdd"), Today.AddDays(3).ToString("yyyyMMdd")})
+                                           O.BuildLists()
+                                           Return O
+                                       End Function)
+            Assert.Equal(Tuple.Create(1, Today.AddDays(3)), Tuple.Create(L.MaxBlocks, L.ExpiryBlocks(0).Date))
+        End Sub
     End Class
 End Namespace
