@@ -263,7 +263,7 @@ Public Class FastSimTrade
             'Position the label 
             Using myGraph As Graphics = lblPosition.CreateGraphics
                 Dim mySize As SizeF
-                mySize = myGraph.MeasureString(Me.Text, lblPosition.Font, lblPosition.Width)
+                mySize = myGraph.MeasureString(vstrMessaage, lblPosition.Font, lblPosition.Width)
                 ' The height allows one measured line, doubled for two-line messages.
                 If vstrMessaage.Contains(vbCrLf) Then
                     lblPosition.Height = Math.Ceiling(mySize.Height) * 2
