@@ -317,7 +317,7 @@ Friend Module AppCommon
         ' IBActive.
         If IBTWS.ServerVersion > 0 Then
             RKey = AppCommon.HKCURegKeyBase & "Software\ZalroRa\IB"
-            AppCommon.ReadWSGIBRegistryParial()
+            AppCommon.ReadWSGIBRegistryPartial()
 
             ' Parsed as (HostClientID = 0) Or DevMode. Account, order and position features are
             ' available only for client 0 or in DevMode.
@@ -433,7 +433,7 @@ Friend Module AppCommon
         If AccessAccount Then IBAM.StartSubscription()
         OOC = New OrdersOnCharts
         ' The chart marker file is named per day, as tsyyMMddChart.dat in LogFolder. LogFolder
-        ' must already be read, which ReadWSGIBRegistryParial does during connect.
+        ' must already be read, which ReadWSGIBRegistryPartial does during connect.
         OOC.FilePath = AppCommon.LogFolder & "ts" & Format(Now, "yyMMdd") & "Chart.dat"
         IBBugLog.AddTimed(OOC.FilePath & " has chart markers'")
     End Sub
@@ -1170,7 +1170,7 @@ Friend Module AppCommon
             HostClientID = AppCommon.HostClientIDDefault
         End If
     End Sub
-    Friend Sub ReadWSGIBRegistryParial()
+    Friend Sub ReadWSGIBRegistryPartial()
         On Error Resume Next
         Dim name As String
 
@@ -2062,7 +2062,7 @@ Friend Module AppCommon
             Return True
         Catch ex As Exception
             ' When the Eastern zone cannot be found, the local machine's daylight flag is used
-            ' with the same -4/-5 values and False is returned. ReadWSGIBRegistryParial logs that
+            ' with the same -4/-5 values and False is returned. ReadWSGIBRegistryPartial logs that
             ' case.
             currentZone = TimeZone.CurrentTimeZone
 

@@ -9,13 +9,13 @@ Friend Class CountDownTimer
     ''' Duration should be a multiple of 10 seconds: the 10-second timer must land exactly on 30, or
     ''' it never hands over to per-second ticks. Example: 120 steps 110, 100 … 30.
     ''' </summary>
-    Friend Sub Display(ByVal Code As String, Optional ByVal Duraction As Integer = 120)
+    Friend Sub Display(ByVal Code As String, Optional ByVal Duration As Integer = 120)
         tmr10Sec.Enabled = True
         tmrSec.Enabled = False
         If NormalBack.IsEmpty Then NormalBack = Me.BackColor
         Me.BackColor = NormalBack
         WasNormalBack = True
-        TimeLeft = Duraction
+        TimeLeft = Duration
         StockCode = Code
         lblCode.Text = StockCode
         lblCode.Font = Me.Font

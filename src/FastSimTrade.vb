@@ -256,16 +256,16 @@ Public Class FastSimTrade
 
     End Sub
 
-    Private Sub SetPositionLabel(ByVal vstrMessaage As String)
+    Private Sub SetPositionLabel(ByVal vstrMessage As String)
         On Error Resume Next
-        lblPosition.Text = vstrMessaage
+        lblPosition.Text = vstrMessage
         If lblPosition.Text.Length > 0 Then
             'Position the label 
             Using myGraph As Graphics = lblPosition.CreateGraphics
                 Dim mySize As SizeF
-                mySize = myGraph.MeasureString(vstrMessaage, lblPosition.Font, lblPosition.Width)
+                mySize = myGraph.MeasureString(vstrMessage, lblPosition.Font, lblPosition.Width)
                 ' The height allows one measured line, doubled for two-line messages.
-                If vstrMessaage.Contains(vbCrLf) Then
+                If vstrMessage.Contains(vbCrLf) Then
                     lblPosition.Height = Math.Ceiling(mySize.Height) * 2
                 Else
                     lblPosition.Height = Math.Ceiling(mySize.Height)
@@ -873,7 +873,7 @@ Public Class FastSimTrade
             picMoodBad.Visible = (vbytMarketMoodBits And 1) > 0
         End If
     End Sub
-    Private Sub ForecReload()
+    Private Sub ForceReload()
         On Error Resume Next
         Dim L As OptionList
         Dim sngLastPrice As Single
@@ -1663,7 +1663,7 @@ Public Class FastSimTrade
     Private Sub picReload_Click(sender As Object, e As EventArgs) Handles picReload.Click
         On Error Resume Next
         PostWarning("Requesting Option Data", 10)
-        ForecReload()
+        ForceReload()
         picReload.Visible = False
     End Sub
 

@@ -316,14 +316,14 @@ Public Class FastTrade
 
     End Sub
 
-    Private Sub SetPositionLabel(vstrMessaage As String)
+    Private Sub SetPositionLabel(vstrMessage As String)
         On Error Resume Next
-        lblPosition.Text = vstrMessaage
+        lblPosition.Text = vstrMessage
 
         If lblPosition.Text.Length > 0 Then
             Using g As Graphics = lblPosition.CreateGraphics
-                Dim s As SizeF = g.MeasureString(vstrMessaage, lblPosition.Font, lblPosition.Width)
-                If vstrMessaage.Contains(vbCrLf) Then
+                Dim s As SizeF = g.MeasureString(vstrMessage, lblPosition.Font, lblPosition.Width)
+                If vstrMessage.Contains(vbCrLf) Then
                     lblPosition.Height = (Math.Ceiling(s.Height)) * 2.0R
                 Else
                     lblPosition.Height = Math.Ceiling(s.Height)
@@ -1195,7 +1195,7 @@ SendDumpOrder_exit:
         End If
     End Sub
 
-    Private Sub ForecReload()
+    Private Sub ForceReload()
         On Error Resume Next
         Dim rOL As OptionList = OLM.OptionLists(mstrCode)
         ' Rebuilding needs a known stock price to centre the strikes on.
@@ -2155,7 +2155,7 @@ GetSubscriptions_exit:
         On Error Resume Next
         PostWarning("Requesting Option Data", UpDownToShow)
 
-        ForecReload()
+        ForceReload()
         picReload.Visible = False
     End Sub
 

@@ -150,7 +150,7 @@ Namespace IB_Data_Feed
 			' Runs on every fifth call, and only while the market is open. The counter resets
 			' either way.
 			If OneSecondCounter > 4 Then
-				If AppCOmmon.MarketOpen = True Then
+				If AppCommon.MarketOpen = True Then
 					PeriodicCleanup()
 				End If
 
@@ -319,7 +319,7 @@ Namespace IB_Data_Feed
 			On Error Resume Next
 			Dim sng As Single = TM.LastTickPrice(ActiveStock)
 			If sng < 0.01 Then
-				sng = AppCOmmon.BM.LastRTBPrice(ActiveStock)
+				sng = AppCommon.BM.LastRTBPrice(ActiveStock)
 			End If
 			Return sng
 		End Function

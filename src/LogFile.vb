@@ -42,10 +42,10 @@ Public Class LogFile
     End If
   End Sub
 
-  Friend Sub AddSec(ByVal vString As String, Optional vblnIncudeTime As Boolean = False)
+  Friend Sub AddSec(ByVal vString As String, Optional vblnIncludeTime As Boolean = False)
     On Error Resume Next
     Dim vNext As String
-    If vblnIncudeTime Then
+    If vblnIncludeTime Then
       If MarketOpen = True Then
         vString = FormatDateTime(MarketOpenTime.AddSeconds(MarketSeconds), DateFormat.LongTime) & ">" & vString
       Else

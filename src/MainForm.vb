@@ -199,7 +199,7 @@ Friend Class MainForm
     Public Sub realtimeBar(reqId As Integer, time As Long, open As Double, high As Double, low As Double, close As Double, volume As Decimal, wap As Decimal, count As Integer) Implements EWrapper.realtimeBar
         Post(Sub()
                  If Series(reqId) = ActiveTypes.AMRTB AndAlso rBM IsNot Nothing Then
-                     rBM.UpdateRealtTimeBars(reqId, time, CSng(open), CSng(high), CSng(low), CSng(close), CInt(volume))
+                     rBM.UpdateRealTimeBars(reqId, time, CSng(open), CSng(high), CSng(low), CSng(close), CInt(volume))
                  End If
              End Sub)
     End Sub

@@ -538,7 +538,7 @@ Class OrderManager
                 theone = frmOptionQuad.ShareOptionInfo(1)
             Case OrderOptionBuyPreference.OutOfMoney
                 theone = frmOptionQuad.ShareOptionInfo(0)
-            Case OrderOptionBuyPreference.LowestImpiedVolatility
+            Case OrderOptionBuyPreference.LowestImpliedVolatility
                 ' Both volatilities must be known. On a tie, position 0 is chosen.
                 If two.ImpVol > 0 And one.ImpVol > 0 Then
                     theone = If(two.ImpVol < one.ImpVol, frmOptionQuad.ShareOptionInfo(1), frmOptionQuad.ShareOptionInfo(0))
@@ -608,7 +608,7 @@ Class OrderManager
                 theone = frmOptionQuad.ShareOptionInfo(2)
             Case OrderOptionBuyPreference.OutOfMoney
                 theone = frmOptionQuad.ShareOptionInfo(3)
-            Case OrderOptionBuyPreference.LowestImpiedVolatility
+            Case OrderOptionBuyPreference.LowestImpliedVolatility
                 If two.ImpVol > 0 And one.ImpVol > 0 Then
                     theone = If(two.ImpVol < one.ImpVol, frmOptionQuad.ShareOptionInfo(2), frmOptionQuad.ShareOptionInfo(3))
                 End If

@@ -7,7 +7,7 @@ Namespace IB_Data_Feed
         InTheMoney = 0
         OutOfMoney = 1
         BestOpenInterest = 2
-        LowestImpiedVolatility = 3
+        LowestImpliedVolatility = 3
         HighestVolumeToday = 4
     End Enum
 

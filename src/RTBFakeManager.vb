@@ -145,7 +145,7 @@ Namespace IB_Data_Feed
       ' The next bar's volume is counted from here.
       StartVolume = LastVolume
 
-      BM.UpdateRealtTimeBars(Code, CurrentRTB)
+      BM.UpdateRealTimeBars(Code, CurrentRTB)
 
       ' The next bar starts at this close. Because Open is now set, later saves write a bar even
       ' with no new ticks.

@@ -641,7 +641,7 @@ Public Class StockBarManager
         ' Removing the ID mapping makes later bars on it resolve to no item.
         ReqIDs.Remove(ReqID.ToString)
     End Sub
-    Friend Sub UpdateRealtTimeBars(ByVal ReqID As Integer, ByVal Seconds As Long, ByVal Open As Single, ByVal High As Single, ByVal Low As Single, ByVal Close As Single, ByVal Volume As Integer)
+    Friend Sub UpdateRealTimeBars(ByVal ReqID As Integer, ByVal Seconds As Long, ByVal Open As Single, ByVal High As Single, ByVal Low As Single, ByVal Close As Single, ByVal Volume As Integer)
         On Error Resume Next
         Dim vrTC As RTB
         Dim vstrCode As String
@@ -720,7 +720,7 @@ Public Class StockBarManager
     ''' Writes a bar built elsewhere, stamped five seconds after LastMarketTime. It gets a slot if
     ''' it has none.
     ''' </summary>
-    Friend Sub UpdateRealtTimeBars(ByVal Code As String, ByVal b1 As OneRTB)
+    Friend Sub UpdateRealTimeBars(ByVal Code As String, ByVal b1 As OneRTB)
 
         Dim vrTC As RTB
 

@@ -117,7 +117,7 @@ Finished:
         Next
         Return -1
     End Function
-    Private Function FindEligble() As String
+    Private Function FindEligible() As String
         On Error Resume Next
         ' First Check Current Code
         If Len(AppCommon.CurrentStockCode) > 0 Then
@@ -194,7 +194,7 @@ Finished:
             End If
         End If
         If HQueue.Count > 0 And (AppCommon.MarketOpen Or AppCommon.AfterMarket) Then
-            Dim stCode As String = FindEligble()
+            Dim stCode As String = FindEligible()
             If Len(stCode) > 0 Then
                 ' This shares the 10-second spacing with RequestHistory through LastHRequest.
                 If (Now - LastHRequest).TotalSeconds > 10 And AppCommon.TWSConnected Then

@@ -137,7 +137,7 @@ Friend Class frmBuySellSettings
             Case OrderOptionBuyPreference.InTheMoney : optInTheMoney.Checked = True
             Case OrderOptionBuyPreference.OutOfMoney : optOutOfMoney.Checked = True
             Case OrderOptionBuyPreference.BestOpenInterest : optBestOI.Checked = True
-            Case OrderOptionBuyPreference.LowestImpiedVolatility : optLowestIV.Checked = True
+            Case OrderOptionBuyPreference.LowestImpliedVolatility : optLowestIV.Checked = True
             Case Else : optHighestVolume.Checked = True
         End Select
 
@@ -199,7 +199,7 @@ Friend Class frmBuySellSettings
         If optInTheMoney.Checked Then OMS.BuyPreference = OrderOptionBuyPreference.InTheMoney
         If optOutOfMoney.Checked Then OMS.BuyPreference = OrderOptionBuyPreference.OutOfMoney
         If optBestOI.Checked Then OMS.BuyPreference = OrderOptionBuyPreference.BestOpenInterest
-        If optLowestIV.Checked Then OMS.BuyPreference = OrderOptionBuyPreference.LowestImpiedVolatility
+        If optLowestIV.Checked Then OMS.BuyPreference = OrderOptionBuyPreference.LowestImpliedVolatility
         If optHighestVolume.Checked Then OMS.BuyPreference = OrderOptionBuyPreference.HighestVolumeToday
 
         If optBuyMarket.Checked Then OMS.BuyAt = OrderBuySellPricing.BSDMarket
