@@ -64,12 +64,12 @@ Public Class ATOptionThread
         mintLastMarketMinute = AppCommon.MarketMinutes
 
         If AppCommon.FastTradeVisible Then
-            Dim V95Count As Integer
-            Dim V105Count As Integer
-            Dim V95IV As Single
-            Dim V105IV As Single
-            Dim V95VolumeSum As Decimal
-            Dim V105VolumeSum As Decimal
+            Dim CallCount As Integer
+            Dim PutCount As Integer
+            Dim CallIV As Single
+            Dim PutIV As Single
+            Dim CallVolumeSum As Decimal
+            Dim PutVolumeSum As Decimal
 
             With FastTrade
                 For Each OI In .LastSubscribedCalls
@@ -80,10 +80,10 @@ Public Class ATOptionThread
                             ' Only deltas 15 to 85 inclusive enter the IV figures; the volume
                             ' below counts every matched option.
                             Case 15 To 85
-                                V95IV += OO.ImpVol
-                                V95Count += 1
+                                CallIV += OO.ImpVol
+                                CallCount += 1
                         End Select
-                        V95VolumeSum += OO.VolumeToday
+                        CallVolumeSum += OO.VolumeToday
                     End If
                 Next
 
@@ -93,39 +93,39 @@ Public Class ATOptionThread
                         Dim DS As Integer = OO.DeltaSimple
                         Select Case DS
                             Case 15 To 85
-                                V105IV += OO.ImpVol
-                                V105Count += 1
+                                PutIV += OO.ImpVol
+                                PutCount += 1
                         End Select
-                        V105VolumeSum += OO.VolumeToday
+                        PutVolumeSum += OO.VolumeToday
                     End If
                 Next
 
                 ' Guards division by zero; with no qualifying options the IV column is 0.
-                If V95Count > 0 Then
-                    V95IV = V95IV / V95Count
+                If CallCount > 0 Then
+                    CallIV = CallIV / CallCount
                 End If
 
-                If V105Count > 0 Then
-                    V105IV = V105IV / V105Count
+                If PutCount > 0 Then
+                    PutIV = PutIV / PutCount
                 End If
 
                 StatsLog.Add(CStr(AppCommon.MarketMinutes) _
-                             + vbTab + CStr(V95VolumeSum) _
-                             + vbTab + CStr(V105VolumeSum) _
-                             + vbTab + CStr(V95Count) _
-                             + vbTab + FormatNumber(V95IV, 0) _
-                             + vbTab + CStr(V105Count) _
-                             + vbTab + FormatNumber(V105IV, 0))
+                             + vbTab + CStr(CallVolumeSum) _
+                             + vbTab + CStr(PutVolumeSum) _
+                             + vbTab + CStr(CallCount) _
+                             + vbTab + FormatNumber(CallIV, 0) _
+                             + vbTab + CStr(PutCount) _
+                             + vbTab + FormatNumber(PutIV, 0))
 
             End With
 
         ElseIf AppCommon.FastSimTradeVisible Then
-            Dim V45Count As Integer
-            Dim V65Count As Integer
-            Dim V45IV As Single
-            Dim V65IV As Single
-            Dim V45VolumeSum As Decimal
-            Dim V65VolumeSum As Decimal
+            Dim CallCount As Integer
+            Dim PutCount As Integer
+            Dim CallIV As Single
+            Dim PutIV As Single
+            Dim CallVolumeSum As Decimal
+            Dim PutVolumeSum As Decimal
 
             With FastSimTrade
                 For Each OI In .LastSubscribedCalls
@@ -134,10 +134,10 @@ Public Class ATOptionThread
                         Dim DS As Integer = OO.DeltaSimple
                         Select Case DS
                             Case 15 To 85
-                                V45IV += OO.ImpVol
-                                V45Count += 1
+                                CallIV += OO.ImpVol
+                                CallCount += 1
                         End Select
-                        V45VolumeSum += OO.VolumeToday
+                        CallVolumeSum += OO.VolumeToday
                     End If
                 Next
 
@@ -147,28 +147,28 @@ Public Class ATOptionThread
                         Dim DS As Integer = OO.DeltaSimple
                         Select Case DS
                             Case 15 To 85
-                                V65IV += OO.ImpVol
-                                V65Count += 1
+                                PutIV += OO.ImpVol
+                                PutCount += 1
                         End Select
-                        V65VolumeSum += OO.VolumeToday
+                        PutVolumeSum += OO.VolumeToday
                     End If
                 Next
 
-                If V45Count > 0 Then
-                    V45IV = V45IV / V45Count
+                If CallCount > 0 Then
+                    CallIV = CallIV / CallCount
                 End If
 
-                If V65Count > 0 Then
-                    V65IV = V65IV / V65Count
+                If PutCount > 0 Then
+                    PutIV = PutIV / PutCount
                 End If
 
                 StatsLog.Add(CStr(AppCommon.MarketMinutes) _
-                             + vbTab + CStr(V45VolumeSum) _
-                             + vbTab + CStr(V65VolumeSum) _
-                             + vbTab + CStr(V45Count) _
-                             + vbTab + FormatNumber(V45IV, 0) _
-                             + vbTab + CStr(V65Count) _
-                             + vbTab + FormatNumber(V65IV, 0))
+                             + vbTab + CStr(CallVolumeSum) _
+                             + vbTab + CStr(PutVolumeSum) _
+                             + vbTab + CStr(CallCount) _
+                             + vbTab + FormatNumber(CallIV, 0) _
+                             + vbTab + CStr(PutCount) _
+                             + vbTab + FormatNumber(PutIV, 0))
             End With
 
         End If
