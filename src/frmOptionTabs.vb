@@ -97,10 +97,10 @@ Public Class frmOptionTabs
             mstrCode = CurrentStockCode
             If mstrCode = "" Then mstrCode = "SPY"
             lblStockPrice.Text = mstrCode
-            Dim razp As Integer
-            For razp = 0 To 15
-                sngLastCallPrices(razp) = 0
-                sngLastPutPrices(razp) = 0
+            Dim intRow As Integer
+            For intRow = 0 To 15
+                sngLastCallPrices(intRow) = 0
+                sngLastPutPrices(intRow) = 0
             Next
             msngLastPrice = 0
 
@@ -163,10 +163,10 @@ Public Class frmOptionTabs
         On Error Resume Next
         'This is when the user clicks on a "tab". So the list fundamentally stays the same, just some columns get blanked
         tmrSecond.Enabled = False
-        Dim razp As Integer
-        For razp = 0 To 15
-            sngLastCallPrices(razp) = 0
-            sngLastPutPrices(razp) = 0
+        Dim intRow As Integer
+        For intRow = 0 To 15
+            sngLastCallPrices(intRow) = 0
+            sngLastPutPrices(intRow) = 0
         Next
         PaintList()
         tmrSecond.Enabled = True
@@ -191,19 +191,19 @@ Public Class frmOptionTabs
         lblStockPrice.Font = New Font(lblStockPrice.Font, FontStyle.Bold)
 
         Dim sz As String
-        Dim razp As Integer
-        Dim razi As Integer
+        Dim intCol As Integer
+        Dim intWidth As Integer
 
         ' Reads Col0, Col1, ... as written in frm_FormClosing, by column position. Missing or
         ' non-numeric entries keep the designer width.
-        For razp = 0 To grd.Columns.Count
-            sz = CStr(My.Computer.Registry.GetValue(RegPath, "Col" & razp.ToString, ""))
+        For intCol = 0 To grd.Columns.Count
+            sz = CStr(My.Computer.Registry.GetValue(RegPath, "Col" & intCol.ToString, ""))
             If Len(sz) > 0 Then
-                If Integer.TryParse(sz, razi) Then
-                    If razi >= 5 Then
-                        grd.Columns(razp).Width = razi
+                If Integer.TryParse(sz, intWidth) Then
+                    If intWidth >= 5 Then
+                        grd.Columns(intCol).Width = intWidth
                     Else
-                        grd.Columns(razp).Width = 5
+                        grd.Columns(intCol).Width = 5
                     End If
                 End If
             End If
@@ -230,7 +230,7 @@ Public Class frmOptionTabs
         On Error Resume Next
         Dim c As DataGridViewCell = grd.FirstDisplayedCell
         If Not (c Is Nothing) Then
-            Dim razFirstRow As Integer = c.RowIndex
+            Dim intFirstRow As Integer = c.RowIndex
             If grd.RowCount > 5 Then
                 Dim sngPrice As Single = rTM.LastTickPrice(mstrCode)
                 If sngPrice < 0.01 Then sngPrice = rBM.LastRTBPrice(mstrCode)
@@ -241,11 +241,11 @@ Public Class frmOptionTabs
                     ' Scans from the bottom row up and stops at the first strike above the price.
                     ' Setting the row above as current first, then this row, scrolls both into
                     ' view. Only done with more than five rows.
-                    For razX As Integer = grd.RowCount - 1 To 0 Step -1
-                        sngStrike = CSng(grd.Rows(razX).Cells(grdColumns.Strike).Value)
+                    For intRow As Integer = grd.RowCount - 1 To 0 Step -1
+                        sngStrike = CSng(grd.Rows(intRow).Cells(grdColumns.Strike).Value)
                         If sngStrike > sngPrice Then
-                            If razX > 0 Then grd.CurrentCell = grd.Rows(razX - 1).Cells(grdColumns.Strike)
-                            grd.CurrentCell = grd.Rows(razX).Cells(grdColumns.Strike)
+                            If intRow > 0 Then grd.CurrentCell = grd.Rows(intRow - 1).Cells(grdColumns.Strike)
+                            grd.CurrentCell = grd.Rows(intRow).Cells(grdColumns.Strike)
                             Exit For
                         End If
                     Next
@@ -294,7 +294,7 @@ Public Class frmOptionTabs
     Private Sub MakeTabs()
         On Error Resume Next
         Dim ix As Image = ilLight.Images(0)
-        Dim razCount As Integer
+        Dim intTabCount As Integer
 
         tgTabs.SuspendLayout()
         tgTabs.TabPages.Clear()
@@ -311,24 +311,24 @@ Public Class frmOptionTabs
             dtToday = Now.Date
             Dim lstrMonth As String
             Dim lstrDay As String
-            Dim razi As Integer
+            Dim intBlock As Integer
             Dim d As TabPage
-            For razi = 0 To OLSmall.MaxBlocks - 1
+            For intBlock = 0 To OLSmall.MaxBlocks - 1
                 ' ilLight and ilDark hold seven icons (indices 0 to 6), so at most seven expiries
                 ' get tabs. Image index equals tab index because both are added in the same order.
-                If razi < 7 Then
-                    ldtExpiry = OLSmall.ExpiryBlocks(razi)
+                If intBlock < 7 Then
+                    ldtExpiry = OLSmall.ExpiryBlocks(intBlock)
                     lstrMonth = ldtExpiry.ToString("MMM")
                     lstrDay = ldtExpiry.ToString("dd")
 
                     ' The day count is absolute. 0 shows as "Today", 1 as "1 Day".
                     ldiff = CInt(Math.Abs(DateDiff(DateInterval.Day, dtToday, ldtExpiry)))
                     If DarkMode Then
-                        ix = ilDark.Images(razi)
+                        ix = ilDark.Images(intBlock)
                         Dim bit24image As Image = GenerateIcon(ix, lstrDay, lstrMonth, Color.White)
                         ilGen.Images.Add(bit24image)
                     Else
-                        ix = ilLight.Images(razi)
+                        ix = ilLight.Images(intBlock)
                         Dim bit24image As Image = GenerateIcon(ix, lstrDay, lstrMonth, Color.Black)
                         ilGen.Images.Add(bit24image)
                     End If
@@ -342,9 +342,9 @@ Public Class frmOptionTabs
                             d = New TabPage(ldiff & " Days")
                     End Select
                     tgTabs.TabPages.Add(d)
-                    tgTabs.TabPages(razCount).ImageIndex = razCount
+                    tgTabs.TabPages(intTabCount).ImageIndex = intTabCount
 
-                    razCount += 1
+                    intTabCount += 1
                 End If
             Next
             tgTabs.Visible = True
@@ -400,7 +400,7 @@ Public Class frmOptionTabs
                 'Goal is to find the first number of sortedstrikes.count that is more than the price
 
                 'Start at the bottom, there could be rows blank at the top
-                Dim lastrazwithvalue As Integer = .SortedStrikes.Count - 1
+                Dim intLastStrikeRow As Integer = .SortedStrikes.Count - 1
 
                 If .SortedStrikes.Count > 0 Then
                     grd.RowCount = .SortedStrikes.Count
@@ -408,28 +408,28 @@ Public Class frmOptionTabs
                     ReDim sngLastPutPrices(grd.RowCount - 1)
                     Dim ix As Integer
                     If grd.RowCount > 0 Then
-                        Dim raz As Integer
+                        Dim intStrike As Integer
 
-                        For raz = 0 To .SortedStrikes.Count - 1
-                            ' Strike index raz goes to row Count-1-raz, so the grid lists strikes
+                        For intStrike = 0 To .SortedStrikes.Count - 1
+                            ' Strike index intStrike goes to row Count-1-intStrike, so the grid lists strikes
                             ' in reverse of SortedStrikes order. With 5 strikes, index 0 lands on
                             ' row 4 and index 4 on row 0.
-                            grd.Rows(lastrazwithvalue - raz).Cells(grdColumns.Strike).Value = .SortedStrikes.Values(raz)
+                            grd.Rows(intLastStrikeRow - intStrike).Cells(grdColumns.Strike).Value = .SortedStrikes.Values(intStrike)
                         Next
 
 
-                        Dim rz As Integer = mLastTab
+                        Dim intBlock As Integer = mLastTab
 
-                        If .Calls(rz).Count > 0 Then
+                        If .Calls(intBlock).Count > 0 Then
                             Dim o As OptionInfo
                             Dim ikey As String
                             Dim rcall As Integer
-                            For Each o In .Calls(rz)
+                            For Each o In .Calls(intBlock)
                                 ikey = o.StrikeString
                                 ix = CInt(.StrikeIndex(ikey))
                                 ' Same reversal as the strike column, through StrikeIndex, so each
                                 ' contract lands on its own strike's row.
-                                rcall = lastrazwithvalue - ix
+                                rcall = intLastStrikeRow - ix
                                 grd.Rows(rcall).Cells(grdColumns.OptCallCode).Value = o.OptCode
                                 grd.Rows(rcall).Cells(grdColumns.CallConID).Value = o.ConId
                                 If o.VolumeToday > 0 Then
@@ -447,14 +447,14 @@ Public Class frmOptionTabs
                             Next
                         End If
 
-                        If .Puts(rz).Count > 0 Then
+                        If .Puts(intBlock).Count > 0 Then
                             Dim oPut As OptionInfo
                             Dim ikey As String
                             Dim rput As Integer
-                            For Each oPut In .Puts(rz)
+                            For Each oPut In .Puts(intBlock)
                                 ikey = oPut.StrikeString
                                 ix = CInt(.StrikeIndex(ikey))
-                                rput = lastrazwithvalue - ix
+                                rput = intLastStrikeRow - ix
                                 grd.Rows(rput).Cells(grdColumns.OptPutCode).Value = oPut.OptCode
                                 grd.Rows(rput).Cells(grdColumns.PutConID).Value = oPut.ConId
                                 If oPut.VolumeToday > 0 Then
@@ -470,7 +470,7 @@ Public Class frmOptionTabs
                         End If
 
                         If MarketOpen Then
-                            SubscribeThese(mstrCode, .Calls(rz), .Puts(rz), OLSmall)
+                            SubscribeThese(mstrCode, .Calls(intBlock), .Puts(intBlock), OLSmall)
                         End If
                     End If
 
@@ -528,7 +528,7 @@ Public Class frmOptionTabs
         ' Each price item is stamped with mstrCode in SubscribeOne, so it is set to the symbol
         ' being subscribed.
         mstrCode = vstrStock
-        Dim lastrazwithvalue As Integer = L.SortedStrikes.Count - 1
+        Dim intLastStrikeRow As Integer = L.SortedStrikes.Count - 1
 
         Dim intCount As Integer
         If rCalls.Count > 0 Then
@@ -857,17 +857,17 @@ Public Class frmOptionTabs
         My.Computer.Registry.CurrentUser.CreateSubKey(sKey).Close()
         Dim sz As String = FormDimensionsToString(Me, False, False)
         My.Computer.Registry.SetValue(RegPath, "Location", sz)
-        Dim razp As Integer
+        Dim intCol As Integer
         Dim intWidth As Integer
-        razp = 0
+        intCol = 0
         For Each c As DataGridViewColumn In grd.Columns
             intWidth = c.Width
             sz = intWidth.ToString
             ' Widths under 5 are not saved. InitControls also raises loaded widths to at least 5.
             If intWidth >= 5 Then
-                My.Computer.Registry.SetValue(RegPath, "Col" & razp.ToString, sz)
+                My.Computer.Registry.SetValue(RegPath, "Col" & intCol.ToString, sz)
             End If
-            razp += 1
+            intCol += 1
         Next
     End Sub
     Private Sub frm_KeyUp(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyUp
