@@ -16,7 +16,7 @@ Friend Module AppCommon
     Friend Const WM_MenuChar As Int32 = &H120
     Friend Const MinColWidth As Integer = 5
     Friend Const StatusBarHeight As Integer = 20
-    Friend Const StatusTimerHeight As Integer = 32
+    Friend Const GridTextRedGB As Integer = 32
     Friend Const CByte0 As Byte = 0
     Friend Const CByte1 As Byte = 1
     Friend Const CByte253 As Byte = 253
@@ -119,7 +119,7 @@ Friend Module AppCommon
     Friend FastSimTradeHasContracts As Boolean
 #End Region
 
-    Friend Const OptionUpdateMilliseconds As Integer = 250
+    Friend Const SpeechMaxLength As Integer = 250
     ''' <summary>
     ''' 1200 and 480.
     ''' </summary>
@@ -555,8 +555,8 @@ Friend Module AppCommon
             MyWarningBackColor = WarningBackColor
             PriceColor = Drawing.Color.Blue
             GridTextGreen = Drawing.Color.FromArgb(40, 168, 40)
-            ' Light-mode red text is (255, 32, 32), taken from StatusTimerHeight.
-            GridTextRed = Drawing.Color.FromArgb(255, StatusTimerHeight, StatusTimerHeight)
+            ' Light-mode red text is (255, 32, 32).
+            GridTextRed = Drawing.Color.FromArgb(255, GridTextRedGB, GridTextRedGB)
             GridBackGreen = Drawing.Color.FromArgb(192, 255, 192)
             GridBackRed = Drawing.Color.FromArgb(255, 192, 192)
             TimeGettingOldBack = Drawing.Color.GhostWhite
@@ -1581,9 +1581,8 @@ Friend Module AppCommon
     Friend Sub SendSpeech(ByVal vstrText As String)
         On Error Resume Next
         Dim lngLen As Byte
-        ' The text is capped at 250 characters (the value of OptionUpdateMilliseconds) so its
-        ' length always fits the Byte written at 980004.
-        vstrText = Left(vstrText, OptionUpdateMilliseconds)
+        ' The text is capped at 250 characters so its length always fits the Byte written at 980004.
+        vstrText = Left(vstrText, SpeechMaxLength)
         lngLen = Len(vstrText)
         If lngLen = 0 Then Exit Sub
         ' The speech index runs 1 to 254 and never 0 after the first call: at 254 it resets to 0
@@ -1724,9 +1723,8 @@ Friend Module AppCommon
 
     Friend Sub SetFocusFromRemote(ByVal hWnd As IntPtr, frm As Form)
         On Error Resume Next
-        ' This Boolean TM hides the module's StockTickManager TM inside this method.
-        Dim TM As Boolean
-        TM = frm.TopMost
+        Dim blnWasTopMost As Boolean
+        blnWasTopMost = frm.TopMost
 
         ' Switching TopMost off and on raises the form above other windows. The saved value is
         ' restored at the end.
@@ -1740,7 +1738,7 @@ Friend Module AppCommon
             SetAppFocus(frm.Handle)
         End If
         frm.Activate()
-        If Not TM Then
+        If Not blnWasTopMost Then
             frm.TopMost = False
         End If
     End Sub

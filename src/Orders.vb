@@ -384,19 +384,19 @@ Public Class PositionManager
     ''' </summary>
     Friend Sub UpdateSubscriptions()
         On Error Resume Next
-        Dim strCall, strCode As String
+        Dim strStock, strOptCode As String
         Dim OneOption As OptionInfo = Nothing
         For Each pos As OnePosition In dataList
             With pos
                 If Not OSM.Tracking(.ConID) Then
-                    strCall = pos.contract.Symbol
-                    If Len(strCall) > 0 Then
-                        If OLM.OptionLists.Contains(strCall) Then
-                            Dim OneList As OptionList = OLM.OptionLists(strCall)
-                            strCode = pos.contract.LocalSymbol
-                            If OneList.Options.Contains(strCode) Then
-                                OneOption = OneList.Options(strCode)
-                                SubscribeOne(OneOption, strCall)
+                    strStock = pos.contract.Symbol
+                    If Len(strStock) > 0 Then
+                        If OLM.OptionLists.Contains(strStock) Then
+                            Dim OneList As OptionList = OLM.OptionLists(strStock)
+                            strOptCode = pos.contract.LocalSymbol
+                            If OneList.Options.Contains(strOptCode) Then
+                                OneOption = OneList.Options(strOptCode)
+                                SubscribeOne(OneOption, strStock)
                             End If
                         End If
                     End If
