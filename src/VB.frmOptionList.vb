@@ -188,10 +188,10 @@ Friend Class frmOptionList
             str = sRval
             If Len(str) > 0 Then
                 If Integer.TryParse(str, iColLen) Then
-                    If iColLen >= 5 Then
+                    If iColLen >= MinColWidth Then
                         grd.Columns(iCol).Width = iColLen
                     Else
-                        grd.Columns(iCol).Width = 5
+                        grd.Columns(iCol).Width = MinColWidth
                     End If
                 End If
             End If
@@ -438,9 +438,9 @@ Friend Class frmOptionList
     Protected Overrides Sub WndProc(ByRef m As System.Windows.Forms.Message)
         On Error Resume Next
         Select Case m.Msg
-            ' &H120 is WM_MENUCHAR; it is answered with AppCommon.TellWinProcIgnore instead of
+            ' WM_MENUCHAR is answered with AppCommon.TellWinProcIgnore instead of
             ' default processing.
-            Case &H120
+            Case WM_MenuChar
                 m.Result = AppCommon.TellWinProcIgnore
 
             Case Else
@@ -472,7 +472,7 @@ Friend Class frmOptionList
             sVal = iColLen.ToString
 
             ' Widths under 5 are not saved, which matches the floor used when loading.
-            If iColLen >= 5 Then
+            If iColLen >= MinColWidth Then
                 sCol = "Col" & iCurrentCol.ToString
                 My.Computer.Registry.SetValue(RegPath, sCol, sVal)
             End If
@@ -506,7 +506,7 @@ Friend Class frmOptionList
 
         On Error Resume Next
 
-        Dim bPut As Boolean = False
+        Dim blnResetWindow As Boolean = False
         Dim str As String
 
         ' Column 0 is the strike and row -1 is the header; neither holds a contract.
@@ -517,16 +517,16 @@ Friend Class frmOptionList
                 If Len(str) > 0 Then
                     If Len(str) > 0 Then
 
-                        ' Right-click marks a put and Ctrl opens the analysis window instead of
-                        ' the buy confirmation.
+                        ' Right-click resets the window's place and Ctrl opens the analysis window
+                        ' instead of the buy confirmation.
                         If e.Button = MouseButtons.Right Then
-                            bPut = True
+                            blnResetWindow = True
                         End If
 
                         If Not My.Computer.Keyboard.CtrlKeyDown Then
-                            AppCommon.OSM.StartBuyConfirm(str, mstrCode, bPut, My.Computer.Keyboard.ShiftKeyDown, True, "")
+                            AppCommon.OSM.StartBuyConfirm(str, mstrCode, blnResetWindow, My.Computer.Keyboard.ShiftKeyDown, True, "")
                         Else
-                            AppCommon.OSM.StartOptionX(str, mstrCode, bPut)
+                            AppCommon.OSM.StartOptionX(str, mstrCode, blnResetWindow)
                         End If
 
                     End If
@@ -570,12 +570,12 @@ Friend Class frmOptionList
 
     Private Sub picQuad_MouseUp(sender As Object, e As MouseEventArgs) Handles picQuad.MouseUp
 
-        Dim bPut As Boolean
-        If e.Button = MouseButtons.Right Then bPut = True
+        Dim blnResetWindow As Boolean
+        If e.Button = MouseButtons.Right Then blnResetWindow = True
 
         Try
             With frmOptionQuad
-                .Display(bPut)
+                .Display(blnResetWindow)
                 .rTM = Me.rTM
                 .rBM = Me.rBM
             End With

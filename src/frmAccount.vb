@@ -104,9 +104,9 @@ Friend Class frmAccount : Implements IAppEventsInterface
         On Error Resume Next
 
         Select Case m.Msg
-            ' 288 is WM_MENUCHAR, which Windows sends when Alt plus a key matches no menu.
+            ' WM_MENUCHAR is what Windows sends when Alt plus a key matches no menu.
             ' Answering it here skips the default handling, which beeps.
-            Case 288
+            Case WM_MenuChar
                 m.Result = AppCommon.TellWinProcIgnore
             Case Else
                 MyBase.WndProc(m)

@@ -405,7 +405,7 @@ Partial Friend Class frmAsk
         Select Case m.Msg
 
             ' Answered with TellWinProcIgnore and not passed to the base procedure.
-            Case &H120 'WM_MENUCHAR
+            Case WM_MenuChar
                 m.Result = TellWinProcIgnore
 
             Case Else

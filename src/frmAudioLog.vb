@@ -95,10 +95,10 @@ Friend Class frmAudioLog
             s = My.Computer.Registry.GetValue(RegPath, "Col" & I.ToString, "")
             If Len(s) > 0 Then
                 If Integer.TryParse(s, j) Then
-                    If j >= 5 Then
+                    If j >= MinColWidth Then
                         grd.Columns(I).Width = j
                     Else
-                        grd.Columns(I).Width = 5
+                        grd.Columns(I).Width = MinColWidth
                     End If
                 End If
             End If
@@ -143,7 +143,7 @@ Friend Class frmAudioLog
     Protected Overrides Sub WndProc(ByRef m As Message)
         On Error Resume Next
         Select Case m.Msg
-            Case &H120
+            Case WM_MenuChar
                 m.Result = TellWinProcIgnore
             Case Else
                 MyBase.WndProc(m)
@@ -163,7 +163,7 @@ Friend Class frmAudioLog
         For Each clm As DataGridViewColumn In grd.Columns
             j = clm.Width : s = j.ToString
             ' Widths below 5 are not written, so the value stored earlier stays.
-            If j >= 5 Then My.Computer.Registry.SetValue(RegPath, "Col" & I.ToString, s)
+            If j >= MinColWidth Then My.Computer.Registry.SetValue(RegPath, "Col" & I.ToString, s)
             I += 1
         Next
     End Sub

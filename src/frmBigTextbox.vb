@@ -82,7 +82,7 @@ Friend Class frmBigTextbox
     Protected Overrides Sub WndProc(ByRef m As Message)
         On Error Resume Next
         Select Case m.Msg
-            Case &H120 : m.Result = TellWinProcIgnore
+            Case WM_MenuChar : m.Result = TellWinProcIgnore
             Case Else : MyBase.WndProc(m)
         End Select
     End Sub

@@ -678,7 +678,7 @@ Friend Class frmBuyConfirm
         Select Case m.Msg
             ' WM_MENUCHAR is answered with AppCommon.TellWinProcIgnore instead of the default
             ' handling.
-            Case &H120
+            Case WM_MenuChar
                 m.Result = AppCommon.TellWinProcIgnore
             Case Else
                 MyBase.WndProc(m)

@@ -226,7 +226,7 @@ Friend Class frmBuySellSPX
     Protected Overrides Sub WndProc(ByRef m As System.Windows.Forms.Message)
         On Error Resume Next
         Select Case m.Msg
-            Case 288
+            Case WM_MenuChar
                 m.Result = CType(TellWinProcIgnore, IntPtr) 'let windows know we're ignoring this event
             Case Else
                 MyBase.WndProc(m)

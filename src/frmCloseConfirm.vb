@@ -1060,13 +1060,13 @@ Friend Class frmCloseConfirm
 #Region "STATUS CHANGE"
 
     ''' <summary>
-    ''' Message 288 is answered with TellWinProcIgnore and never reaches the base window procedure.
+    ''' WM_MENUCHAR is answered with TellWinProcIgnore and never reaches the base window procedure.
     ''' Every other message passes through.
     ''' </summary>
     Protected Overrides Sub WndProc(ByRef m As Message)
         On Error Resume Next
         Select Case m.Msg
-            Case Is = 288
+            Case WM_MenuChar
                 m.Result = TellWinProcIgnore
                 Exit Sub
         End Select

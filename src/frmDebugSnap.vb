@@ -146,9 +146,9 @@ Friend Class frmDebugSnap
     Protected Overrides Sub WndProc(ByRef m As Message)
         On Error Resume Next
         Select Case m.Msg
-            ' Message 288 gets TellWinProcIgnore and never reaches the base handler; every other
+            ' WM_MENUCHAR gets TellWinProcIgnore and never reaches the base handler; every other
             ' message does.
-            Case 288
+            Case WM_MenuChar
                 m.Result = TellWinProcIgnore
             Case Else
                 MyBase.WndProc(m)

@@ -74,10 +74,10 @@ Friend Class frmHawk
                 If Integer.TryParse(strX, intX) Then
                     ' Stored widths below 5 are raised to 5; text that is not a number is ignored
                     ' and the designer width stays.
-                    If intX >= 5 Then
+                    If intX >= MinColWidth Then
                         grd.Columns(lngX).Width = intX
                     Else
-                        grd.Columns(lngX).Width = 5
+                        grd.Columns(lngX).Width = MinColWidth
                     End If
                 End If
             End If
@@ -268,7 +268,7 @@ Friend Class frmHawk
         Select Case m.Msg
             ' This one message is answered here and never reaches the base form; every other
             ' message goes through.
-            Case &H120
+            Case WM_MenuChar
                 m.Result = AppCommon.TellWinProcIgnore  ' ignore the event
             Case Else
                 MyBase.WndProc(m)
@@ -289,15 +289,15 @@ Friend Class frmHawk
         Dim strData As String = libStrings.FormDimensionsToString(Me, False, False)
         My.Computer.Registry.SetValue(RegPath, "Location", strData)
 
-        Dim intPtr As Integer
+        Dim intWidth As Integer
         Dim intX As Integer = 0
         ' Columns iterate by index, not display order, so each width goes back to the same Col key
         ' after the user reorders columns.
         For Each col As DataGridViewColumn In grd.Columns
-            intPtr = col.Width
-            strData = intPtr.ToString()
+            intWidth = col.Width
+            strData = intWidth.ToString()
             ' Widths under 5 are not written and the earlier saved value stays.
-            If intPtr >= 5 Then My.Computer.Registry.SetValue(RegPath, "Col" & intX.ToString, strData)
+            If intWidth >= MinColWidth Then My.Computer.Registry.SetValue(RegPath, "Col" & intX.ToString, strData)
             intX += 1
         Next col
 

@@ -222,7 +222,7 @@ Friend Class frmIBErrors
         On Error Resume Next
 
         Select Case m.Msg
-            Case 288
+            Case WM_MenuChar
                 m.Result = TellWinProcIgnore
             Case Else
                 MyBase.WndProc(m)

@@ -83,7 +83,7 @@ Public Class frmMBox
         On Error Resume Next
 
         Select Case m.Msg
-            Case 288
+            Case WM_MenuChar
                 m.Result = AppCommon.TellWinProcIgnore
             Case Else
                 MyBase.WndProc(m)

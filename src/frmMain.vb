@@ -50,9 +50,9 @@ Public Class frmMain
         On Error Resume Next
 
         Select Case (m.Msg)
-            ' &H120 is WM_MENUCHAR, sent for an Alt+key with no matching mnemonic; it is answered
+            ' WM_MENUCHAR is sent for an Alt+key with no matching mnemonic; it is answered
             ' here and never reaches the base handler.
-            Case &H120
+            Case WM_MenuChar
                 m.Result = TellWinProcIgnore
             Case Else
                 MyBase.WndProc(m)

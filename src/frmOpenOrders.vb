@@ -288,10 +288,10 @@ Public Class frmOpenOrders
                 If Integer.TryParse(sTemp, iWidth) Then
                     ' Stored widths below 5 are raised to 5, so no column can be restored as
                     ' invisible.
-                    If iWidth >= 5 Then
+                    If iWidth >= MinColWidth Then
                         grd.Columns.Item(i).Width = iWidth
                     Else
-                        grd.Columns.Item(i).Width = 5
+                        grd.Columns.Item(i).Width = MinColWidth
                     End If
                 End If
             End If
@@ -571,11 +571,10 @@ Public Class frmOpenOrders
 
     Protected Overrides Sub WndProc(ByRef m As System.Windows.Forms.Message)
         On Error Resume Next
-        Const WM_TELLLINK As Integer = &H120 'to send teX messages
 
         Select Case m.Msg
             ' These messages are answered here and never reach the base procedure.
-            Case WM_TELLLINK
+            Case WM_MenuChar
                 m.Result = AppCommon.TellWinProcIgnore
 
             Case Else
@@ -603,7 +602,7 @@ Public Class frmOpenOrders
             RegData = iWidth.ToString
             ' Widths under 5 are not written, so the previous stored width for that column is
             ' kept.
-            If iWidth >= 5 Then ' have a min reg size.
+            If iWidth >= MinColWidth Then ' have a min reg size.
                 My.Computer.Registry.SetValue(RegPath, "Col" + iCol.ToString, RegData)
             End If
             iCol += 1

@@ -1474,12 +1474,10 @@ Friend Class frmOptionQuad
 
         On Error Resume Next
 
-        Const WM_MENUCHAR As Integer = &H120
-
         Select Case m.Msg
             ' WM_MENUCHAR arrives when an Alt key combination matches no menu. It is answered here
             ' instead of going to the default handling.
-            Case WM_MENUCHAR
+            Case WM_MenuChar
                 m.Result = AppCommon.TellWinProcIgnore
             Case Else
                 MyBase.WndProc(m)

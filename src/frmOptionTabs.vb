@@ -200,10 +200,10 @@ Public Class frmOptionTabs
             sz = CStr(My.Computer.Registry.GetValue(RegPath, "Col" & intCol.ToString, ""))
             If Len(sz) > 0 Then
                 If Integer.TryParse(sz, intWidth) Then
-                    If intWidth >= 5 Then
+                    If intWidth >= MinColWidth Then
                         grd.Columns(intCol).Width = intWidth
                     Else
-                        grd.Columns(intCol).Width = 5
+                        grd.Columns(intCol).Width = MinColWidth
                     End If
                 End If
             End If
@@ -836,7 +836,7 @@ Public Class frmOptionTabs
         Select Case m.Msg
             ' Alt-key handling is done by ProcessKeystroke in frm_KeyUp, so this message is
             ' answered here instead of by the base handler.
-            Case &H120 'WM_MENUCHAR
+            Case WM_MenuChar
                 m.Result = TellWinProcIgnore
             Case Else
                 MyBase.WndProc(m)
@@ -864,7 +864,7 @@ Public Class frmOptionTabs
             intWidth = c.Width
             sz = intWidth.ToString
             ' Widths under 5 are not saved. InitControls also raises loaded widths to at least 5.
-            If intWidth >= 5 Then
+            If intWidth >= MinColWidth Then
                 My.Computer.Registry.SetValue(RegPath, "Col" & intCol.ToString, sz)
             End If
             intCol += 1

@@ -599,8 +599,8 @@ Partial Friend Class frmOptionX
 
         Select Case m.Msg
             'ignore the copy function
-            Case 288
-                ' Message 288 gets the ignore result and never reaches the base WndProc; all other
+            Case WM_MenuChar
+                ' WM_MENUCHAR gets the ignore result and never reaches the base WndProc; all other
                 ' messages pass through.
                 m.Result = AppCommon.TellWinProcIgnore
             Case Else

@@ -205,10 +205,10 @@ Friend Class frmPositions
             ' gives "", which fails TryParse, so the designer width is kept.
             If strData IsNot Nothing Then
                 If Integer.TryParse(strData, intWidth) Then
-                    If intWidth >= 5 Then
+                    If intWidth >= MinColWidth Then
                         grd.Columns(clmnt).Width = intWidth
                     Else
-                        grd.Columns(clmnt).Width = 5
+                        grd.Columns(clmnt).Width = MinColWidth
                     End If
                 End If
             End If
@@ -515,7 +515,7 @@ Friend Class frmPositions
         Select Case m.Msg
             ' Unmatched Alt keys are answered with TellWinProcIgnore instead of the default
             ' handling, which would beep.
-            Case &H120 ' WM_MENUCHAR
+            Case WM_MenuChar
                 m.Result = TellWinProcIgnore
             Case Else
                 MyBase.WndProc(m)
@@ -545,7 +545,7 @@ Friend Class frmPositions
         For Each clmn As DataGridViewColumn In grd.Columns
             intvalue = clmn.Width
             strData = intvalue.ToString
-            If intvalue >= 5 Then
+            If intvalue >= MinColWidth Then
                 ' -- only register if a sensible value
                 My.Computer.Registry.SetValue(RegPath, "Col" & _
                     intCounter.ToString, strData)

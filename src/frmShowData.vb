@@ -155,14 +155,14 @@ Public Class frmShowData
         End If
     End Sub
     ''' <summary>
-    ''' Window message 288 is answered with TellWinProcIgnore and never reaches the base handler.
+    ''' WM_MENUCHAR is answered with TellWinProcIgnore and never reaches the base handler.
     ''' Every other message goes through unchanged.
     ''' </summary>
     Protected Overrides Sub WndProc(ByRef m As System.Windows.Forms.Message)
         On Error Resume Next
         'Let windows preprocess
         Select Case m.Msg
-            Case 288
+            Case WM_MenuChar
                 m.Result = TellWinProcIgnore
             Case Else
                 MyBase.WndProc(m)

@@ -198,7 +198,7 @@ Friend Class frmStockDebug
     Protected Overrides Sub WndProc(ByRef m As System.Windows.Forms.Message)
         On Error Resume Next
         Select Case m.Msg
-            Case 288
+            Case WM_MenuChar
                 m.Result = AppCommon.TellWinProcIgnore ' Can intercept messages here
             Case Else
                 MyBase.WndProc(m)
