@@ -772,11 +772,11 @@ SendDumpOrder_exit:
         ' This refreshes LastPainted on every active option just before
         ' RemoveDormantFastTradeOptions runs in OneSecondEvent.
         For Each rOpInfo In ActiveCalls
-            rOP = OSM.SetConIDItem(4, rOpInfo.ConId)
+            rOP = OSM.SetConIDItem(FastOFID, rOpInfo.ConId)
             rOP.LastPainted = I
         Next
         For Each rOpInfo In ActivePuts
-            rOP = OSM.SetConIDItem(4, rOpInfo.ConId)
+            rOP = OSM.SetConIDItem(FastOFID, rOpInfo.ConId)
             rOP.LastPainted = I
         Next
         mintKeepAliveCount = 0
@@ -821,7 +821,7 @@ SendDumpOrder_exit:
 
         On Error Resume Next
 
-        Dim rOP As OptionPrice = OSM.SetConIDItem(4, o.ConId)
+        Dim rOP As OptionPrice = OSM.SetConIDItem(FastOFID, o.ConId)
         With rOP
             .LastPainted = Environment.TickCount And Integer.MaxValue
             .StockCode = mstrCode

@@ -362,7 +362,7 @@ Friend Class OptionSnapManager
         'first clean up snap collections
 
         Dim query = From x In ConIDList
-                    Where (x.Value.Contains(5))
+                    Where (x.Value.Contains(FastSimOFID))
 
 
         AppCommon.FastSimTradeHasContracts = True
@@ -425,7 +425,7 @@ Friend Class OptionSnapManager
         'first clean up snap collections
 
         Dim query = From x In ConIDList
-                    Where (x.Value.Contains(4))
+                    Where (x.Value.Contains(FastOFID))
 
 
         AppCommon.FastTradeHasContracts = True
@@ -483,7 +483,7 @@ Friend Class OptionSnapManager
         Dim removeOld As Integer = (Environment.TickCount And Integer.MaxValue) - 4500
 
         SyncLock LockControl
-            Dim Quads = From x In ConIDList Where (x.Value.Contains(1))
+            Dim Quads = From x In ConIDList Where (x.Value.Contains(QuadOFID))
             Dim RemoveConIDList As New List(Of Integer)
 
             For Each vkvp In Quads
@@ -537,7 +537,7 @@ Friend Class OptionSnapManager
         'first clean up snap collections
 
         Dim query = From x In ConIDList
-                    Where (x.Value.Contains(3))
+                    Where (x.Value.Contains(TabsOFID))
 
 
         AppCommon.OptionTabsHasContracts = True
@@ -588,7 +588,7 @@ Friend Class OptionSnapManager
         'first clean up snap collections
 
         Dim query = From x In ConIDList
-                    Where (x.Value.Contains(6))
+                    Where (x.Value.Contains(PositionsOFID))
 
         AppCommon.PositionsHasContracts = True
         If Not query.Count > 0 Then
@@ -638,13 +638,13 @@ Friend Class OptionSnapManager
         'first clean up snap collections
         SyncLock LockControl
             Dim query = From x In ConIDList
-                        Where (x.Value.Contains(6))
+                        Where (x.Value.Contains(PositionsOFID))
 
             For Each vkvp In query
                 ' Owner 6 is stripped from every list. A contract left with no owner is dropped at
                 ' once, with no painted-time check, while a contract still used by another owner
                 ' keeps its request.
-                vkvp.Value.Remove(6)
+                vkvp.Value.Remove(PositionsOFID)
                 If vkvp.Value.Count = 0 Then
                     RemoveMe.Add(vkvp.Key)
                 End If
@@ -685,7 +685,7 @@ Friend Class OptionSnapManager
         'first clean up snap collections
         SyncLock LockControl
             Dim query = From x In ConIDList
-                        Where (x.Value.Contains(2))
+                        Where (x.Value.Contains(HawkOFID))
 
             For Each vkvp In query
                 ' Owner 2 is stripped from lists shared with other owners. Contracts held only by
@@ -693,7 +693,7 @@ Friend Class OptionSnapManager
                 If vkvp.Value.Count = 1 Then
                     RemoveMe.Add(vkvp.Key)
                 Else
-                    vkvp.Value.Remove(2)
+                    vkvp.Value.Remove(HawkOFID)
                 End If
             Next
             Dim vOPrice As OptionPrice
@@ -749,13 +749,13 @@ Friend Class OptionSnapManager
         On Error Resume Next
         SyncLock LockControl
             Dim query = From x In ConIDList _
-                        Where (x.Value.Contains(2))
+                        Where (x.Value.Contains(HawkOFID))
             Dim vRemove As New List(Of Integer)
             Dim vOPrice As OptionPrice
 
             For Each kvp In query
                 If ConID = kvp.Key Then
-                    kvp.Value.Remove(2)
+                    kvp.Value.Remove(HawkOFID)
                     If kvp.Value.Count = 0 Then
                         If Items.ContainsKey(ConID) Then
                             vOPrice = Items(ConID)

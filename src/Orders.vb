@@ -410,7 +410,7 @@ Public Class PositionManager
     End Sub
     Private Sub SubscribeOne(ByVal o As OptionInfo, ByVal strStock As String)
         On Error Resume Next
-        Dim MyPrice As OptionPrice = OSM.SetConIDItem(6, o.ConID) ' 6 = Active
+        Dim MyPrice As OptionPrice = OSM.SetConIDItem(PositionsOFID, o.ConID)
         With MyPrice
             .LastPainted = TickNow
             .StockCode = strStock

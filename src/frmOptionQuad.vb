@@ -1396,7 +1396,7 @@ Friend Class frmOptionQuad
         OptInfos(i) = o
 
         'starts the ball rolling
-        OP = AppCommon.OSM.SetConIDItem(1, o.ConId)
+        OP = AppCommon.OSM.SetConIDItem(QuadOFID, o.ConId)
         OPrices(i) = OP
 
         'populate OPrice's static values so we do not have to retrieve them continuously
