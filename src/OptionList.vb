@@ -95,7 +95,7 @@ Friend Class OptionList
         For intBlock = 0 To MaxBlocks - 1
             Dim StrikeCode As String
             Dim n1 As Integer
-            Dim UpperStrike As Integer
+            Dim intUpperStart As Integer
             Dim intStartOption As Integer
             Dim intEndOption As Integer
             Dim ContractCount As Integer
@@ -153,13 +153,13 @@ Friend Class OptionList
 
             ' Upper range runs from the strike after the base up to n1 + 10, clipped to the last
             ' index. It is skipped when the base is already the last strike.
-            UpperStrike = n1 + 1
-            If UpperStrike < SortedStrikes.Count Then
-                intStartOption = n1 + UpDownReq
-                If intStartOption >= SortedStrikes.Count Then
-                    intStartOption = SortedStrikes.Count - 1
+            intUpperStart = n1 + 1
+            If intUpperStart < SortedStrikes.Count Then
+                intEndOption = n1 + UpDownReq
+                If intEndOption >= SortedStrikes.Count Then
+                    intEndOption = SortedStrikes.Count - 1
                 End If
-                For N = UpperStrike To intStartOption
+                For N = intUpperStart To intEndOption
                     StrikeCode = FormatNumber(SortedStrikes.Values(N), 2, 0, 0, 0)
                     Option1 = New Contract With {.Symbol = Replace(StockCode, ".", " "), .Strike = SortedStrikes.Values(N), .Right = "C", .Multiplier = "100", .Exchange = "SMART", .Currency = "USD", .IncludeExpired = False, .LastTradeDateOrContractMonth = ExpiryString, .SecType = "OPT"}
                     If Option1.Symbol = "SPX" Then Option1.TradingClass = "SPXW"

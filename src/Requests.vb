@@ -771,15 +771,15 @@ Public Class StockBarManager
         sm.WriteByte(mbytCycle, 1200)
     End Sub
     Friend Sub WriteBarCode(ByRef b As RTB)
-        Dim vintSlot As Integer
+        Dim vintMemPointer As Integer
 
         On Error Resume Next
 
         If b.Slot > 0 Then
             ' Each slot is a BlockSize block: 5 code characters, then six Int32 fields (5 + 24 =
             ' 29). Slot 3 starts at memBase + 58.
-            vintSlot = memBase + ((b.Slot - 1) * BlockSize)
-            sm.WriteString(Left(b.Code & mstrPad, 5), vintSlot)
+            vintMemPointer = memBase + ((b.Slot - 1) * BlockSize)
+            sm.WriteString(Left(b.Code & mstrPad, 5), vintMemPointer)
         End If
         WriteCount()
     End Sub
