@@ -56,7 +56,7 @@ Namespace IB_Data_Feed.Tests
             Return accts
         End Function
 
-        ''' <summary>Jobs 38, 48: ShowFocusAccount opens Account with the account ids and the cash of the market file.</summary>
+        ''' <summary>ShowFocusAccount opens Account with the account ids and the cash of the market file.</summary>
         <Fact>
         Public Sub AccountWindowShowsAccountsAndCash()
             Dim accts = MarketAccounts()
@@ -68,7 +68,7 @@ Namespace IB_Data_Feed.Tests
             F.Ui(Sub() frmAccount.Close())
         End Sub
 
-        ''' <summary>Job 50: Shift+= on an open window, the Positions settings icon and a buy keystroke
+        ''' <summary>Shift+= on an open window, the Positions settings icon and a buy keystroke
         ''' with keystrokes disabled open the order defaults; the last highlights the setting.</summary>
         <Fact>
         Public Sub OrderDefaultsOpenFromKeyIconAndKeystrokeGate()
@@ -96,7 +96,7 @@ Namespace IB_Data_Feed.Tests
             F.Ui(Sub() frmBuySellSettings.Close())
         End Sub
 
-        ''' <summary>Jobs 50, 38, 39: ShowOrderDefaults, a change applied lands in the registry and sizes
+        ''' <summary>ShowOrderDefaults, a change applied lands in the registry and sizes
         ''' the next Buy confirm (percent of the account's cash, at the ask); an empty amount is refused.</summary>
         <Fact>
         Public Sub OrderDefaultsAppliedSizeTheNextBuyConfirm()
@@ -141,7 +141,7 @@ Namespace IB_Data_Feed.Tests
                  End Sub)
         End Sub
 
-        ''' <summary>Jobs 52, 46, 38: Fast Trade BUY on a chosen panel is filled by the TWS stand-in,
+        ''' <summary>Fast Trade BUY on a chosen panel is filled by the TWS stand-in,
         ''' Fast Trade turns to selling, Positions shows the holding and the cash follows; without a
         ''' bid the reason shows instead.</summary>
         <Fact>
@@ -190,7 +190,7 @@ Namespace IB_Data_Feed.Tests
                  End Sub)
         End Sub
 
-        ''' <summary>Job 53: a Fast Sim Trade BUY holds one contract at the ask and sends no order.</summary>
+        ''' <summary>A Fast Sim Trade BUY holds one contract at the ask and sends no order.</summary>
         <Fact>
         Public Sub FastSimTradeBuyHoldsOneWithoutOrder()
             F.Stocks("SPY", "SPX")
@@ -207,7 +207,7 @@ Namespace IB_Data_Feed.Tests
             F.Ui(Sub() FastSimTrade.Close())
         End Sub
 
-        ''' <summary>Job 51: ATShowStatus opens the auto-trade status, which logs the auto-trader's
+        ''' <summary>ATShowStatus opens the auto-trade status, which logs the auto-trader's
         ''' commands from SMAT and exports the open trade window's options to SMATOut.</summary>
         <Fact>
         Public Sub AutoTradeStatusTakesCommandsAndExports()

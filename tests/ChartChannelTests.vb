@@ -21,14 +21,14 @@ Namespace IB_Data_Feed.Tests
             Assert.True(F.WaitFor(Function() Codes.All(Function(c) HM.SlotForCode(c) > 0 AndAlso BM.SlotForCode(c) > 0 AndAlso TM.SlotForCode(c) > 0), 10))
         End Sub
 
-        ''' <summary>Job 9: the chart's sizes are taken; its mode flags (none here) stay off.</summary>
+        ''' <summary>The chart's sizes are taken; its mode flags (none here) stay off.</summary>
         <Fact>
         Public Sub ChartSizesAndModeFlagsAreRead()
             Assert.True(F.Ui(Function() RM.MaxRequestStocks = Feed.MaxStocks AndAlso RM.StockCodeSize = 5))
             Assert.False(F.Ui(Function() RM.SPXMode Or RM.RendaNia Or RM.LuxuryEdition))
         End Sub
 
-        ''' <summary>Job 14: a bar reload with a higher counter renews history, bars and ticks; the same counter again does nothing.</summary>
+        ''' <summary>A bar reload with a higher counter renews history, bars and ticks; the same counter again does nothing.</summary>
         <Fact>
         Public Sub BarReloadRenewsOnHigherCounterOnly()
             StocksReady("SPY")
@@ -45,7 +45,7 @@ Namespace IB_Data_Feed.Tests
             Assert.Equal(After, RequestIDs("SPY"))
         End Sub
 
-        ''' <summary>Job 15: the chart's IBRestart command renews every stock's requests and says so on the main window.</summary>
+        ''' <summary>The chart's IBRestart command renews every stock's requests and says so on the main window.</summary>
         <Fact>
         Public Sub RestartRenewsAllStocks()
             StocksReady("SPY", "AAPL")
@@ -55,7 +55,7 @@ Namespace IB_Data_Feed.Tests
             Assert.NotEqual(Before, RequestIDs("SPY") & RequestIDs("AAPL"))
         End Sub
 
-        ''' <summary>Jobs 16, 49: the chart's current stock reaches the open Bid/Ask window, which shows that stock's prices.</summary>
+        ''' <summary>The chart's current stock reaches the open Bid/Ask window, which shows that stock's prices.</summary>
         <Fact>
         Public Sub CurrentStockReachesBidAsk()
             StocksReady("SPY", "AAPL")
@@ -69,7 +69,7 @@ Namespace IB_Data_Feed.Tests
             F.Ui(Sub() Feed.Form(Of frmAsk)().Close())
         End Sub
 
-        ''' <summary>Job 17: clicks on a code in the feed summary send it back to the chart (left: change, right: mini chart),
+        ''' <summary>Clicks on a code in the feed summary send it back to the chart (left: change, right: mini chart),
         ''' but a left click waits while a change from the chart is unread.</summary>
         <Fact>
         Public Sub StockChoiceGoesBackToChart()
@@ -96,7 +96,7 @@ Namespace IB_Data_Feed.Tests
             F.Ui(Sub() Feed.Form(Of frmShowData)().Close())
         End Sub
 
-        ''' <summary>Job 54: the feed summary lists each slot's history, 5-second bar and tick, in visible text.</summary>
+        ''' <summary>The feed summary lists each slot's history, 5-second bar and tick, in visible text.</summary>
         <Fact>
         Public Sub FeedSummaryShowsEachSlot()
             StocksReady("SPY")
@@ -107,7 +107,7 @@ Namespace IB_Data_Feed.Tests
             F.Ui(Sub() Feed.Form(Of frmShowData)().Close())
         End Sub
 
-        ''' <summary>Job 56: the stock monitor follows the current stock's ticks and 5-second bars.</summary>
+        ''' <summary>The stock monitor follows the current stock's ticks and 5-second bars.</summary>
         <Fact>
         Public Sub MonitorFollowsCurrentStock()
             StocksReady("SPY")
@@ -118,7 +118,7 @@ Namespace IB_Data_Feed.Tests
             F.Ui(Sub() Feed.Form(Of frmStockDebug)().Close())
         End Sub
 
-        ''' <summary>Job 18: the chart's mood byte is taken, but the bad-mood picture is for the Luxury edition only.</summary>
+        ''' <summary>The chart's mood byte is taken, but the bad-mood picture is for the Luxury edition only.</summary>
         <Fact>
         Public Sub MarketMoodNeedsLuxuryEdition()
             F.Command(CommandCodes.ShowFocusFastTrade)
@@ -131,7 +131,7 @@ Namespace IB_Data_Feed.Tests
                  End Sub)
         End Sub
 
-        ''' <summary>Job 21: a command opens its window; the same byte again does nothing until it changes. (Under Xvfb
+        ''' <summary>A command opens its window; the same byte again does nothing until it changes. (Under Xvfb
         ''' without a window manager no window takes the focus, so that part is not checked.)</summary>
         <Fact>
         Public Sub CommandByteActsOnChange()
@@ -149,7 +149,7 @@ Namespace IB_Data_Feed.Tests
             F.Ui(Sub() Feed.Form(Of frmIBErrors)().Close())
         End Sub
 
-        ''' <summary>Jobs 22, 58, 59: a spoken notice goes to the chart's speech block and the audio log only while the log
+        ''' <summary>A spoken notice goes to the chart's speech block and the audio log only while the log
         ''' is open; its fading box shows either way and closes itself.</summary>
         <Fact>
         Public Sub NoticeSpeaksOnlyWithAudioLogOpen()
@@ -171,7 +171,7 @@ Namespace IB_Data_Feed.Tests
             F.Ui(Sub() Feed.Form(Of frmBuySellSettings)().Close())
         End Sub
 
-        ''' <summary>Jobs 23, 55: an unknown symbol's IB error (200) reaches the chart's error block; the error list leaves
+        ''' <summary>An unknown symbol's IB error (200) reaches the chart's error block; the error list leaves
         ''' code 200 out but shows the symbol's missing 5-second bars once they are renewed.</summary>
         <Fact>
         Public Sub UnknownSymbolReportsErrors()
@@ -184,7 +184,7 @@ Namespace IB_Data_Feed.Tests
             F.Stocks("SPY")
         End Sub
 
-        ''' <summary>Job 24: keys with a modifier, F keys and arrows go to the chart with the form's name; others stay; Alt+Z moves the form home.</summary>
+        ''' <summary>Keys with a modifier, F keys and arrows go to the chart with the form's name; others stay; Alt+Z moves the form home.</summary>
         <Fact>
         Public Sub KeystrokesGoToChart()
             Dim Index = Function() AppSharedMemory.SMHP.GetByte(AppCommon.HMLKeyboardIndex)
@@ -203,7 +203,7 @@ Namespace IB_Data_Feed.Tests
             Assert.Equal(Point.Empty, F.Ui(Function() F.Main.Location))
         End Sub
 
-        ''' <summary>Jobs 25, 26: AlignWindows snaps near edges together; RestoreWindows brings every window to 0,0.</summary>
+        ''' <summary>AlignWindows snaps near edges together; RestoreWindows brings every window to 0,0.</summary>
         <Fact>
         Public Sub AlignAndResetWindows()
             F.Command(CommandCodes.ShowFocusIBErrors)
@@ -224,7 +224,7 @@ Namespace IB_Data_Feed.Tests
                  End Sub)
         End Sub
 
-        ''' <summary>Job 27: DarkMode and LightMode from the chart repaint the open windows (Fast Trade is always dark).</summary>
+        ''' <summary>DarkMode and LightMode from the chart repaint the open windows (Fast Trade is always dark).</summary>
         <Fact>
         Public Sub DarkAndLightModeRepaintOpenWindows()
             StocksReady("SPY")

@@ -6,14 +6,14 @@ Namespace IB_Data_Feed.Tests
             Me.F = f
         End Sub
 
-        ''' <summary>Job 2: the feed connects to TWS and says so in shared memory.</summary>
+        ''' <summary>The feed connects to TWS and says so in shared memory.</summary>
         <Fact>
         Public Sub ConnectsAndReportsActive()
             Assert.Equal(CByte(AppCommon.IBServerStatusCodes.IBActive), F.Ui(Function() AppSharedMemory.SMIBO.GetByte(1)))
             Assert.NotEqual(0, F.Ui(Function() AppSharedMemory.SMHP.GetByte(3)))
         End Sub
 
-        ''' <summary>Jobs 10-13: a stock list from the chart brings the stock's history, 5-second bars and ticks into SMHP.</summary>
+        ''' <summary>A stock list from the chart brings the stock's history, 5-second bars and ticks into SMHP.</summary>
         <Fact>
         Public Sub StockListBringsHistoryBarsAndTicks()
             F.Stocks("SPY")
@@ -26,7 +26,7 @@ Namespace IB_Data_Feed.Tests
             Assert.True(F.WaitFor(Function() TM.SlotForCode("SPY") > 0 AndAlso AppSharedMemory.SMHP.GetString(Tick(), 5).Trim = "SPY" AndAlso AppSharedMemory.SMHP.GetInt32(Tick() + 5) > 50000, 30), "no tick")
         End Sub
 
-        ''' <summary>Job 10: a code left out of the next list is unsubscribed and its slots freed; the others stay.</summary>
+        ''' <summary>A code left out of the next list is unsubscribed and its slots freed; the others stay.</summary>
         <Fact>
         Public Sub StockListDropsRemovedCode()
             F.Stocks("SPY", "AAPL")

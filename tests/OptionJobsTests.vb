@@ -27,7 +27,7 @@ Namespace IB_Data_Feed.Tests
             End With
         End Function
 
-        ''' <summary>Jobs 28, 29, 43, 44 (issue 6): the option chain reaches Option List, Quad and Fast Trade with quotes.</summary>
+        ''' <summary>The option chain reaches Option List, Quad and Fast Trade with quotes.</summary>
         <Fact>
         Public Sub OptionChainReachesListQuadAndFastTrade()
             Dim L As OptionList = SpyChain()
@@ -45,7 +45,7 @@ Namespace IB_Data_Feed.Tests
                  End Sub)
         End Sub
 
-        ''' <summary>Job 45 (issues 12, 17): one tab per expiry, opening on the rollover block; a clicked tab shows that expiry's strikes and is kept across a stock change; tab text follows dark mode.</summary>
+        ''' <summary>One tab per expiry, opening on the rollover block; a clicked tab shows that expiry's strikes and is kept across a stock change; tab text follows dark mode.</summary>
         <Fact>
         Public Sub OptionTabsShowOneTabPerExpiry()
             Dim L As OptionList = SpyChain()
@@ -84,7 +84,7 @@ Namespace IB_Data_Feed.Tests
             F.Ui(Sub() Feed.Form(Of frmOptionTabs)().Close())
         End Sub
 
-        ''' <summary>Jobs 41, 42: an option's stamp window shows its quote; Show all stamps restores it.</summary>
+        ''' <summary>An option's stamp window shows its quote; Show all stamps restores it.</summary>
         <Fact>
         Public Sub OptionStampShowsQuoteAndShowAllStampsRestoresIt()
             Dim L As OptionList = SpyChain()
@@ -99,7 +99,7 @@ Namespace IB_Data_Feed.Tests
             Assert.True(F.WaitFor(Function() X() Is Nothing, 5))
         End Sub
 
-        ''' <summary>Job 57: the diagnostics window lists the option requests.</summary>
+        ''' <summary>The diagnostics window lists the option requests.</summary>
         <Fact>
         Public Sub DebugSnapListsOptionRequests()
             SpyChain()
@@ -112,7 +112,7 @@ Namespace IB_Data_Feed.Tests
                  End Sub)
         End Sub
 
-        ''' <summary>Jobs 19, 20: a hawk list subscribes options of a stock no window shows, and the gem block lists the stocks.</summary>
+        ''' <summary>A hawk list subscribes options of a stock no window shows, and the gem block lists the stocks.</summary>
         <Fact>
         Public Sub HawkListWatchesOptionsAndExportsGems()
             SpyChain()
@@ -127,8 +127,8 @@ Namespace IB_Data_Feed.Tests
             F.Ui(Sub() AppSharedMemory.SMIBI.WriteByte(0, 14))
         End Sub
 
-        ''' <summary>Job 30: rollover, quad flash and bid/ask markers are read from the registry; with rollover on, a list
-        ''' whose expiries are today and tomorrow is complete and rolls to tomorrow's block (issue 17).</summary>
+        ''' <summary>Rollover, quad flash and bid/ask markers are read from the registry; with rollover on, a list
+        ''' whose expiries are today and tomorrow is complete and rolls to tomorrow's block.</summary>
         <Fact>
         Public Sub OptionDisplaySettingsAreRead()
             Registry.SetValue(SnapKey, "Rollover", "5")
@@ -150,7 +150,7 @@ Namespace IB_Data_Feed.Tests
             Assert.Equal(Tuple.Create(0, True, False), F.Ui(Function() Tuple.Create(AppCommon.OptionRolloverDays, AppCommon.OptionQuadFlash, AppCommon.OptionBidAskMarkers)))
         End Sub
 
-        ''' <summary>Issue 12: Fast Sim Trade's four option panels rescale with the window.</summary>
+        ''' <summary>Fast Sim Trade's four option panels rescale with the window.</summary>
         <Fact>
         Public Sub FastSimTradePanelsRescale()
             F.Command(CommandCodes.ShowFocusFastSimTrade)

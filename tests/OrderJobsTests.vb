@@ -1,7 +1,7 @@
 Imports Microsoft.Win32
 
 Namespace IB_Data_Feed.Tests
-    ''' <summary>Jobs 31-37, 39, 40, 47: voice/keystroke trading commands, the order and position engines and their screens.</summary>
+    ''' <summary>Voice/keystroke trading commands, the order and position engines and their screens.</summary>
     <Collection("2 Feed")>
     Public Class OrderJobsTests
         Private ReadOnly F As Feed
@@ -69,7 +69,7 @@ Namespace IB_Data_Feed.Tests
             Return F.Ui(Function() AppSharedMemory.SMHP.GetString(980005, AppSharedMemory.SMHP.GetByte(980004)))
         End Function
 
-        ''' <summary>Jobs 39, 36, 47, 37: a blank contracts box blocks the send; an order sent from a Buy confirm comes back in Open Orders and, filled, in Positions.</summary>
+        ''' <summary>A blank contracts box blocks the send; an order sent from a Buy confirm comes back in Open Orders and, filled, in Positions.</summary>
         <Fact>
         Public Sub BuyConfirmOrderComesBackInOpenOrdersAndPositions()
             Dim o As OptionInfo = SpyOption(True)
@@ -95,7 +95,7 @@ Namespace IB_Data_Feed.Tests
             End Try
         End Sub
 
-        ''' <summary>Jobs 31, 34: a working order is spoken as pending; Cancel ALL cancels it; then none is pending.</summary>
+        ''' <summary>A working order is spoken as pending; Cancel ALL cancels it; then none is pending.</summary>
         <Fact>
         Public Sub PendingOrderIsSpokenAndCancelAllCancelsIt()
             Dim o As OptionInfo = SpyOption(False)
@@ -115,7 +115,7 @@ Namespace IB_Data_Feed.Tests
             End Try
         End Sub
 
-        ''' <summary>Jobs 33, 32: keystroke buy needs the keystrokes enabled and the quad; then it opens the Buy confirm of a quad call; the quad speaks its stats.</summary>
+        ''' <summary>Keystroke buy needs the keystrokes enabled and the quad; then it opens the Buy confirm of a quad call; the quad speaks its stats.</summary>
         <Fact>
         Public Sub KeystrokeBuyCallNeedsKeystrokesAndQuadThenOpensBuyConfirm()
             SpyOption(True)
@@ -141,7 +141,7 @@ Namespace IB_Data_Feed.Tests
             End Try
         End Sub
 
-        ''' <summary>Jobs 31, 35, 37: held options are spoken; Exit All at Bid queues a sell at the bid that closes the position.</summary>
+        ''' <summary>Held options are spoken; Exit All at Bid queues a sell at the bid that closes the position.</summary>
         <Fact>
         Public Sub HeldOptionIsSpokenAndExitAllAtBidSellsIt()
             Dim o As OptionInfo = SpyOption(True)
@@ -162,7 +162,7 @@ Namespace IB_Data_Feed.Tests
             End Try
         End Sub
 
-        ''' <summary>Job 40: the Close confirm shows the contracts held, a blank count blocks Dump, and Dump sells them at the bid; nothing held warns.</summary>
+        ''' <summary>The Close confirm shows the contracts held, a blank count blocks Dump, and Dump sells them at the bid; nothing held warns.</summary>
         <Fact>
         Public Sub CloseConfirmDumpSellsTheHeldContracts()
             Dim o As OptionInfo = SpyOption(False)

@@ -79,7 +79,7 @@ Namespace IB_Data_Feed.Tests
     <Collection("1 Program")>
     Public Class ProgramTests
 
-        ''' <summary>Jobs 1, 2, 8: the feed starts before TWS, connects, takes TWS's clock, and reconnects after TWS was gone.</summary>
+        ''' <summary>The feed starts before TWS, connects, takes TWS's clock, and reconnects after TWS was gone.</summary>
         <Fact>
         Public Sub StartConnectsTakesTheTwsClockAndReconnects()
             Using r As New ProgramRun("", False)
@@ -95,7 +95,7 @@ Namespace IB_Data_Feed.Tests
             End Using
         End Sub
 
-        ''' <summary>Jobs 4, 3, 60, 62: EndApp saves the open windows (the restored Bid Ask, the Audio Log opened now), writes the day's log; the connect cleared old logs.</summary>
+        ''' <summary>EndApp saves the open windows (the restored Bid Ask, the Audio Log opened now), writes the day's log; the connect cleared old logs.</summary>
         <Fact>
         Public Sub EndAppSavesRestoredWindowsAndWritesTheLog()
             Dim dir As String = Path.Combine(Path.GetTempPath, "feedlogs" & Guid.NewGuid.ToString("N")) & "/"
@@ -127,7 +127,7 @@ Namespace IB_Data_Feed.Tests
             Directory.Delete(dir, True)
         End Sub
 
-        ''' <summary>Job 5: the feed beats every 5 s and ends itself about 20 s after the chart stops.</summary>
+        ''' <summary>The feed beats every 5 s and ends itself about 20 s after the chart stops.</summary>
         <Fact>
         Public Sub FeedEndsItselfWhenTheChartStops()
             Using r As New ProgramRun("", False)
@@ -141,7 +141,7 @@ Namespace IB_Data_Feed.Tests
             End Using
         End Sub
 
-        ''' <summary>Job 7: with -test- the Test button shows; pressing it runs the market clock each second from the open.</summary>
+        ''' <summary>With -test- the Test button shows; pressing it runs the market clock each second from the open.</summary>
         <Fact>
         Public Sub TestButtonRunsTheMarketClock()
             Using r As New ProgramRun("-test-", True)
@@ -183,7 +183,7 @@ Namespace IB_Data_Feed.Tests
             Me.F = f
         End Sub
 
-        ''' <summary>Job 6: the chart's ShowWindows brings back the hidden status window with its times, and the feed summary.</summary>
+        ''' <summary>The chart's ShowWindows brings back the hidden status window with its times, and the feed summary.</summary>
         <Fact>
         Public Sub ShowWindowsShowsTheStatusWindow()
             F.Ui(Sub() F.Main.Hide())

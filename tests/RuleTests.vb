@@ -14,7 +14,7 @@ Namespace IB_Data_Feed.Tests
             GetType(Timer).GetMethod("OnTick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(t, {EventArgs.Empty})
         End Sub
 
-        ''' <summary>Job 46: an order sent with ShowTimer on starts a 2-minute timer in Positions: balloons at 30/20/10 s,
+        ''' <summary>An order sent with ShowTimer on starts a 2-minute timer in Positions: balloons at 30/20/10 s,
         ''' "#SPY# timer" spoken at 0; the close icon hides it.</summary>
         <Fact>
         Public Sub OrderWithShowTimerRunsTheTradeTimer()
