@@ -504,52 +504,52 @@ Class OrderManager
 
         ' Positions 0 and 1 of the quad hold the calls: 1 is chosen for in the money and 0 for out
         ' of the money.
-        Dim two As OptionPrice = frmOptionQuad.ShareOptionPrice(1)
-        Dim one As OptionPrice = frmOptionQuad.ShareOptionPrice(0)
+        Dim InTheMoney As OptionPrice = frmOptionQuad.ShareOptionPrice(1)
+        Dim OutOfTheMoney As OptionPrice = frmOptionQuad.ShareOptionPrice(0)
 
-        If two Is Nothing Then
+        If InTheMoney Is Nothing Then
             AppCommon.AudioMessageAndBox("Buy Prevented", "The Option Quad lacks option information", 5)
             Exit Sub
         End If
-        If one Is Nothing Then
+        If OutOfTheMoney Is Nothing Then
             AppCommon.AudioMessageAndBox("Buy Prevented", "The Option Quad lacks option information", 5)
             Exit Sub
         End If
 
         ' Only the first option's stock code is checked against the current stock.
-        If two.StockCode <> AppCommon.CurrentStockCode Then
+        If InTheMoney.StockCode <> AppCommon.CurrentStockCode Then
             AppCommon.AudioMessageAndBox("Buy Prevented", "The Option Quad has old information", 5)
             Exit Sub
         End If
 
-        Dim theone As OptionInfo = Nothing
+        Dim Chosen As OptionInfo = Nothing
         Select Case AppCommon.OMS.BuyPreference
             Case OrderOptionBuyPreference.BestOpenInterest
                 ' On a tie, or when the first option has no open interest data, position 0 wins or
                 ' nothing is chosen.
-                If two.OInt > 0 Then
-                    theone = If(two.OInt > one.OInt, frmOptionQuad.ShareOptionInfo(1), frmOptionQuad.ShareOptionInfo(0))
+                If InTheMoney.OInt > 0 Then
+                    Chosen = If(InTheMoney.OInt > OutOfTheMoney.OInt, frmOptionQuad.ShareOptionInfo(1), frmOptionQuad.ShareOptionInfo(0))
                 End If
             Case OrderOptionBuyPreference.HighestVolumeToday
-                If two.VolumeToday > 0 Then
-                    theone = If(two.VolumeToday > one.VolumeToday, frmOptionQuad.ShareOptionInfo(1), frmOptionQuad.ShareOptionInfo(0))
+                If InTheMoney.VolumeToday > 0 Then
+                    Chosen = If(InTheMoney.VolumeToday > OutOfTheMoney.VolumeToday, frmOptionQuad.ShareOptionInfo(1), frmOptionQuad.ShareOptionInfo(0))
                 End If
             Case OrderOptionBuyPreference.InTheMoney
-                theone = frmOptionQuad.ShareOptionInfo(1)
+                Chosen = frmOptionQuad.ShareOptionInfo(1)
             Case OrderOptionBuyPreference.OutOfMoney
-                theone = frmOptionQuad.ShareOptionInfo(0)
+                Chosen = frmOptionQuad.ShareOptionInfo(0)
             Case OrderOptionBuyPreference.LowestImpliedVolatility
                 ' Both volatilities must be known. On a tie, position 0 is chosen.
-                If two.ImpVol > 0 And one.ImpVol > 0 Then
-                    theone = If(two.ImpVol < one.ImpVol, frmOptionQuad.ShareOptionInfo(1), frmOptionQuad.ShareOptionInfo(0))
+                If InTheMoney.ImpVol > 0 And OutOfTheMoney.ImpVol > 0 Then
+                    Chosen = If(InTheMoney.ImpVol < OutOfTheMoney.ImpVol, frmOptionQuad.ShareOptionInfo(1), frmOptionQuad.ShareOptionInfo(0))
                 End If
         End Select
 
-        If theone Is Nothing Then
+        If Chosen Is Nothing Then
             AppCommon.AudioMessageAndBox("Buy Prevented", "The Option Quad lacks enough option information", 5)
             Exit Sub
         End If
-        PlaceBuyOrder(theone.OptCode, two.StockCode, "")
+        PlaceBuyOrder(Chosen.OptCode, InTheMoney.StockCode, "")
 
     End Sub
     Friend Sub BuyDefaultPut()
@@ -577,49 +577,49 @@ Class OrderManager
 
         ' Positions 2 and 3 hold the puts: 2 is chosen for in the money and 3 for out of the
         ' money.
-        Dim two As OptionPrice = frmOptionQuad.ShareOptionPrice(2)
-        Dim one As OptionPrice = frmOptionQuad.ShareOptionPrice(3)
+        Dim InTheMoney As OptionPrice = frmOptionQuad.ShareOptionPrice(2)
+        Dim OutOfTheMoney As OptionPrice = frmOptionQuad.ShareOptionPrice(3)
 
-        If two Is Nothing Then
+        If InTheMoney Is Nothing Then
             AppCommon.AudioMessageAndBox("Buy Prevented", "The Option Quad lacks option information", 5)
             Exit Sub
         End If
-        If one Is Nothing Then
+        If OutOfTheMoney Is Nothing Then
             AppCommon.AudioMessageAndBox("Buy Prevented", "The Option Quad lacks option information", 5)
             Exit Sub
         End If
 
-        If two.StockCode <> AppCommon.CurrentStockCode Then
+        If InTheMoney.StockCode <> AppCommon.CurrentStockCode Then
             AppCommon.AudioMessageAndBox("Buy Prevented", "The Option Quad has old information", 5)
             Exit Sub
         End If
 
-        Dim theone As OptionInfo = Nothing
+        Dim Chosen As OptionInfo = Nothing
         Select Case AppCommon.OMS.BuyPreference
             Case OrderOptionBuyPreference.BestOpenInterest
-                If two.OInt > 0 Then
-                    theone = If(two.OInt > one.OInt, frmOptionQuad.ShareOptionInfo(2), frmOptionQuad.ShareOptionInfo(3))
+                If InTheMoney.OInt > 0 Then
+                    Chosen = If(InTheMoney.OInt > OutOfTheMoney.OInt, frmOptionQuad.ShareOptionInfo(2), frmOptionQuad.ShareOptionInfo(3))
                 End If
             Case OrderOptionBuyPreference.HighestVolumeToday
-                If two.VolumeToday > 0 Then
-                    theone = If(two.VolumeToday > one.VolumeToday, frmOptionQuad.ShareOptionInfo(2), frmOptionQuad.ShareOptionInfo(3))
+                If InTheMoney.VolumeToday > 0 Then
+                    Chosen = If(InTheMoney.VolumeToday > OutOfTheMoney.VolumeToday, frmOptionQuad.ShareOptionInfo(2), frmOptionQuad.ShareOptionInfo(3))
                 End If
             Case OrderOptionBuyPreference.InTheMoney
-                theone = frmOptionQuad.ShareOptionInfo(2)
+                Chosen = frmOptionQuad.ShareOptionInfo(2)
             Case OrderOptionBuyPreference.OutOfMoney
-                theone = frmOptionQuad.ShareOptionInfo(3)
+                Chosen = frmOptionQuad.ShareOptionInfo(3)
             Case OrderOptionBuyPreference.LowestImpliedVolatility
-                If two.ImpVol > 0 And one.ImpVol > 0 Then
-                    theone = If(two.ImpVol < one.ImpVol, frmOptionQuad.ShareOptionInfo(2), frmOptionQuad.ShareOptionInfo(3))
+                If InTheMoney.ImpVol > 0 And OutOfTheMoney.ImpVol > 0 Then
+                    Chosen = If(InTheMoney.ImpVol < OutOfTheMoney.ImpVol, frmOptionQuad.ShareOptionInfo(2), frmOptionQuad.ShareOptionInfo(3))
                 End If
         End Select
 
 
-        If theone Is Nothing Then
+        If Chosen Is Nothing Then
             AppCommon.AudioMessageAndBox("Buy Prevented", "The Option Quad lacks enough option information", 5)
             Exit Sub
         End If
-        PlaceBuyOrder(theone.OptCode, two.StockCode, "")
+        PlaceBuyOrder(Chosen.OptCode, InTheMoney.StockCode, "")
 
     End Sub
 
