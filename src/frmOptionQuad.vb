@@ -343,6 +343,12 @@ Friend Class frmOptionQuad
         optCallITM.Clear()
         OptPutITM.Clear()
         OptPutOTM.Clear()
+        ' The counters go back to 0 with the blanked values, so every slot paints them again on the
+        ' next pass.
+        Array.Clear(mintLastGeneral, 0, mintLastGeneral.Length)
+        Array.Clear(mintLastTick, 0, mintLastTick.Length)
+        Array.Clear(mintLastGreek, 0, mintLastGreek.Length)
+        Array.Clear(mdatLastTrade, 0, mdatLastTrade.Length)
     End Sub
     Private Sub ExpiryDateFormat()
         'label needs to highlight what is going on with the Expiry date
@@ -484,7 +490,7 @@ Friend Class frmOptionQuad
                 ClearOldValues()
 
                 ' Only a slot whose contract differs is resubscribed and repainted from scratch.
-                ' Unchanged slots keep their counters and colours.
+                ' Unchanged slots keep their colours and show their values again on the next pass.
                 If _ConIDs(0) <> OInfo.ConId Then
                     'subscribe to option if you need to
                     SubscribeOptionForQuad(OInfo, 0)

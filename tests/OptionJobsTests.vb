@@ -36,6 +36,14 @@ Namespace IB_Data_Feed.Tests
             F.Command(CommandCodes.ShowFocusFastTrade)
             Assert.True(F.WaitFor(Function() Feed.Form(Of frmOptionList)().Text = "Option List for SPY" AndAlso Feed.Form(Of frmOptionList)().grd.Rows.Cast(Of DataGridViewRow).Any(Function(r) r.Cells.Cast(Of DataGridViewCell).Any(Function(c) L.Calls(0).Cast(Of OptionInfo).Any(Function(o) Equals(c.Value, o.OptCode)))), 30), "no option code in Option List")
             Assert.True(F.WaitFor(Function() Feed.Form(Of frmOptionQuad)().Text = "Option Quad SPY" AndAlso Quoted(AppCommon.QuadOFID, "SPY"), 120), "no quad quote")
+            ' The same stock again re-picks the same contracts: the cleared slots show their values on the next paint.
+            Dim Slots = Function() New OptionControl() {Feed.Form(Of frmOptionQuad)().optCallOTM, Feed.Form(Of frmOptionQuad)().optCallITM, Feed.Form(Of frmOptionQuad)().OptPutITM, Feed.Form(Of frmOptionQuad)().OptPutOTM}
+            Assert.True(F.WaitFor(Function() Slots().All(Function(c) c.HighPrice.Text <> ""), 60), "no quad high")
+            Assert.True(F.Ui(Function()
+                                 Feed.Form(Of frmOptionQuad)().ChangedStock()
+                                 GetType(frmOptionQuad).GetMethod("PaintQuad", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Feed.Form(Of frmOptionQuad)(), Nothing)
+                                 Return Slots().All(Function(c) c.HighPrice.Text <> "")
+                             End Function), "the re-picked quad stayed blank")
             ' Fast Trade follows its SPX lock (on by default) or the current stock.
             Assert.True(F.WaitFor(Function() Quoted(AppCommon.FastOFID, "SPX") OrElse Quoted(AppCommon.FastOFID, "SPY"), 120), "no Fast Trade quote")
             F.Ui(Sub()
