@@ -591,7 +591,7 @@ Friend Class frmBuyConfirm
     Private Sub SendOrder()
         On Error Resume Next
         If OrderIsValid() = False Then Exit Sub
-        ' If the form is still hidden 8 seconds after sending, tmrKillWait disposes it; UnHide
+        ' If the form is still hidden 8 seconds after sending, tmrKillWait closes it; UnHide
         ' makes it visible again and so keeps it alive.
         tmrKillWait.Interval = 8000
         tmrKillWait.Enabled = True
@@ -862,8 +862,9 @@ Friend Class frmBuyConfirm
 
     Private Sub tmrKillWait_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles tmrKillWait.Tick
         tmrKillWait.Enabled = False
-        ' Only a form that was never unhidden after sending is disposed.
-        If Me.Visible = False Then Me.Dispose()
+        ' Only a form that was never unhidden after sending is closed, through CloseUp on the next
+        ' paint.
+        If Me.Visible = False Then CloseUp = True
     End Sub
 
     Private Sub cmbAccount_SelectedIndexChanged(ByVal sender As Object, ByVal e As EventArgs) Handles cmbAccount.SelectedIndexChanged

@@ -881,7 +881,7 @@ Friend Class frmCloseConfirm
 
         If OrderIsValid(vblnDump) = False Then Exit Sub
 
-        ' After 8000 ms tmrKillWait disposes the form, but only if it is still hidden. A window
+        ' After 8000 ms tmrKillWait closes the form, but only if it is still hidden. A window
         ' brought back by UnHide survives.
         tmrKillWait.Interval = 8000
         tmrKillWait.Enabled = True
@@ -1316,8 +1316,9 @@ Friend Class frmCloseConfirm
 
     Private Sub tmrKillWait_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tmrKillWait.Tick
         tmrKillWait.Enabled = False
+        ' A form still hidden is closed through CloseUp on the next paint.
         If Not Me.Visible Then
-            Me.Dispose()
+            CloseUp = True
         End If
     End Sub
 

@@ -65,6 +65,31 @@ Namespace IB_Data_Feed.Tests
             End Try
         End Sub
 
+        ''' <summary>An order sent automatically while TWS is away, the option's quote held by Positions: its form, never
+        ''' shown, closes when its wait runs out, its count drops back and it lets the option go.</summary>
+        Private Sub HiddenConfirmClosesWhileTwsAway(o As OptionInfo, Start As Func(Of Form), Count As Func(Of Integer), Queue As Collection)
+            F.Ui(Sub() Feed.Form(Of frmPositions).Display())
+            Assert.True(F.WaitFor(Function() OSM.ConIDList.ContainsKey(o.ConId) AndAlso OSM.Items(o.ConId).Bid > 0.01, 60), "no quote held by Positions")
+            Dim n As Integer = F.Ui(Count)
+            Dim Owners As String = F.Ui(Function() String.Join(",", OSM.ConIDList(o.ConId)))
+            Dim w As Form = F.Ui(Function()
+                                     TWSConnected = False
+                                     Return Start()
+                                 End Function)
+            Dim Queued = Function() Queue.Cast(Of Object).ToList.IndexOf(w) + 1
+            Try
+                Assert.True(F.WaitFor(Function() Queued() > 0, 10), "no automatic order")
+                Assert.True(F.WaitFor(Function() w.IsDisposed, 15), "the hidden confirm stayed")
+            Finally
+                F.Ui(Sub()
+                         TWSConnected = True
+                         If Queued() > 0 Then Queue.Remove(Queued())
+                     End Sub)
+            End Try
+            Assert.Equal(n, F.Ui(Count))
+            Assert.Equal(Owners, F.Ui(Function() String.Join(",", OSM.ConIDList(o.ConId))))
+        End Sub
+
         Private Function Spoken() As String
             Return F.Ui(Function() AppSharedMemory.SMHP.GetString(980005, AppSharedMemory.SMHP.GetByte(980004)))
         End Function
@@ -88,6 +113,7 @@ Namespace IB_Data_Feed.Tests
                 Assert.True(F.WaitFor(Function() Feed.Form(Of frmOpenOrders).grd.Rows.Cast(Of DataGridViewRow).Any(Function(r) CStr(r.Cells(12).Value) = FormatNumber(id, 0) AndAlso CStr(r.Cells(6).Value) = "Filled"), 20), "no filled row in Open Orders")
                 F.Ui(Sub() Feed.Form(Of frmPositions).Display())
                 Assert.True(F.WaitFor(Function() Feed.Form(Of frmPositions).grd.Rows.Cast(Of DataGridViewRow).Any(Function(r) CStr(r.Cells(3).Value) = o.OptCode), 30), "no row in Positions")
+                HiddenConfirmClosesWhileTwsAway(o, Function() OSM.StartBuyConfirm(o.OptCode, "SPY", False, True, False, ""), Function() BuyConfirmCount, IBOM.PendingAddForms)
             Finally
                 Defaults()
                 F.Ui(Sub() Feed.Form(Of frmOpenOrders).Close())
@@ -169,6 +195,7 @@ Namespace IB_Data_Feed.Tests
             Holding(o)
             Transmitting()
             Try
+                HiddenConfirmClosesWhileTwsAway(o, Function() OSM.StartCloseConfirm(o.OptCode, "SPY", False, True, False, False, ""), Function() CloseConfirmCount, IBOM.PendingCloseForms)
                 Dim c As frmCloseConfirm = F.Ui(Function() OSM.StartCloseConfirm(o.OptCode, "SPY", False, True, True, True, ""))
                 Assert.True(F.WaitFor(Function() c.OPrice.Bid > 0.01, 60), "no option quote")
                 F.Ui(Sub() c.FillPrices(True))
@@ -190,6 +217,7 @@ Namespace IB_Data_Feed.Tests
                 F.Ui(Sub() z.Close())
             Finally
                 Defaults()
+                F.Ui(Sub() Feed.Form(Of frmPositions).Close())
             End Try
         End Sub
     End Class
